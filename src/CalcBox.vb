@@ -422,6 +422,7 @@ Public Class CalcBox
         dataInp.kClie = dInp(71)
         dataInp.kMolt = dInp(74)
         dataInp.kGruppo = dInp(72)
+        dataInp.CodValuta = dInp(73)
         If TipoCalc = CALC_PIASTRE Then
             IPLTCalc.CodiceCliente = dataInp.kClie
             IPLTCalc.PermessoPassiEstesi = 1

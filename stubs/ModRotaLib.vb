@@ -64,19 +64,19 @@ Public Module ModRotaLib
                            ByVal Q2 As Double, ByVal T2 As Double, ByVal UR2 As Double, _
                            ByVal Pmbar As Double, ByVal rpm As Double, ByVal modo As Integer) As Double()
         Dim r(17) As Double
-        Dim P, Af, V, Asup, dh, m1, m2, C1, C2, Cmin, Cr, h, NTU, eps, epsBal, Cm, fRot, eh, x1, x2, x1o, x2o, xs, prof As Double
+        Dim P, Af, V, Asup, dh, m1, m2, C1, C2, Cmin, Cr, h, NTU, eps, epsBal, Cm, fRot, eh, x1, x2, x1o, x2o, xs, profondita As Double
         P = IIf(Pmbar > 0, Pmbar * 100, 101325)
         If rpm <= 0 Then rpm = 10
         If modo = 1 Then Q1 = Q1 / 2 : Q2 = Q2 / 2
-        prof = PROF
-        If modo = 2 Then prof = 2 * PROF
+        profondita = PROF
+        If modo = 2 Then profondita = 2 * PROF
         Af = 0.5 * Math.PI * (D / 1000) ^ 2 / 4 * 0.92
-        V = 2 * Af * prof
+        V = 2 * Af * profondita
         dh = Canale(kp) / 1000
         r(8) = Q1 / 3600 / Af
         r(9) = Q2 / 3600 / Af
-        r(10) = 32 * 0.000018 * r(8) / POROSITA * prof / dh ^ 2 + 0.6 * (r(8) / POROSITA) ^ 2
-        r(11) = 32 * 0.000018 * r(9) / POROSITA * prof / dh ^ 2 + 0.6 * (r(9) / POROSITA) ^ 2
+        r(10) = 32 * 0.000018 * r(8) / POROSITA * profondita / dh ^ 2 + 0.6 * (r(8) / POROSITA) ^ 2
+        r(11) = 32 * 0.000018 * r(9) / POROSITA * profondita / dh ^ 2 + 0.6 * (r(9) / POROSITA) ^ 2
         m1 = Q1 / 3600 * 1.204 : m2 = Q2 / 3600 * 1.204
         C1 = m1 * CP : C2 = m2 * CP
         Cmin = Math.Min(C1, C2) : Cr = Cmin / Math.Max(C1, C2)

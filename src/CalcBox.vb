@@ -1187,7 +1187,7 @@ Public Class CalcBox
                 Prezzo = CambioDallEuro(dataInp.kGruppo) * Prezzo * kConfig
 
                 If Not dataInp.ModoCalcolo = SINGOLO Then
-                    Prezzo = CambioDallEuro(dataInp.kGruppo) * Prezzo * 2
+                    Prezzo = Prezzo * 2
                 End If
 
                 dOut(i, OUTROTAPrezzo) = System.Math.Round(Prezzo, 0)

@@ -39,9 +39,11 @@ Public Class WheelTests
     Sub SecondCalculation_AndTwoSeries()
         Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
         Dim d() As Double = Ruota()
-        d(38) = 1
+        d(38) = 1 : d(72) = GR_INGHILTERRA
         Dim n As Integer = Calcola(d, dOut, sOut)
+        Dim singolo As New Dictionary(Of Double, Double)
         For i = 0 To n - 1
+            singolo(dOut(i, OUTROTA_Diam)) = dOut(i, OUTROTAPrezzo)
             Assert.InRange(dOut(i, SecondOUTROTATempAriaRinnovo), 26.0, 31.99)
             Assert.InRange(dOut(i, SecondOUTROTATempAriaEspulsa), 26.01, 32.0)
             Assert.True(dOut(i, SecondOUTROTADPrinnovo) > 0)
@@ -60,7 +62,13 @@ Public Class WheelTests
             Call New CalcBox().AssettoOutEfficienza_SecondoCalcolo(j, Sel_R, rt, rh, et, eh)
             Assert.Equal(et, dOut(i, SecondOUTROTATempEfficiency), 9)
             Assert.InRange(rt, 0.0, 100.0)
+            ' Two wheels, each priced once in the group's currency.
+            If singolo.ContainsKey(dOut(i, OUTROTA_Diam)) Then
+                Assert.InRange(dOut(i, OUTROTAPrezzo), 2 * singolo(dOut(i, OUTROTA_Diam)) - 2, 2 * singolo(dOut(i, OUTROTA_Diam)) + 2)
+                singolo.Remove(dOut(i, OUTROTA_Diam))
+            End If
         Next
+        Assert.Empty(singolo)
     End Sub
 
     <Fact>

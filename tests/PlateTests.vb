@@ -120,4 +120,23 @@ Public Class PlateTests
         Assert.Equal("AF", SiglaFianco(SERIE_B, k_FIANCO_AF))
     End Sub
 
+    <Fact>
+    Sub FrostingUnits_GetTheBypassShareThatKeepsThemClear()
+        Dim d() As Double = Piastra()
+        d(2) = -25 : d(9) = 60
+        Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
+        Dim n As Integer = Calcola(d, dOut, sOut)
+        Dim gelo As Integer = 0
+        For i = 0 To n - 1
+            If dOut(i, OutPercSupBrinEspulsa) > 0 Then
+                gelo += 1
+                Assert.InRange(dOut(i, OUTnoFrostQBP), 0.1, 99.9)
+                Assert.InRange(dOut(i, OUTnoFrostMixTemp), -25.0, dOut(i, OUTTempAriaRinnovo))
+            Else
+                Assert.Equal(0, dOut(i, OUTnoFrostQBP))
+            End If
+        Next
+        Assert.True(gelo > 0)
+    End Sub
+
 End Class

@@ -59,10 +59,11 @@ Module ModPiastre
     End Function
 
     ''' <summary>
-    ''' Cut of the fixed series E model: the one its crossflow name carries (134 or 230).
+    ''' Cut of the fixed series E model: the one its name carries at the standard cut (230 for
+    ''' the XM models, 134 for the others).
     ''' </summary>
     Function TornoTaglio_SerieE() As Double
-        TornoTaglio_SerieE = DefiniscoTipoTaglio(SiglaModelloE(dataInp.iModelloScelto, 230))
+        TornoTaglio_SerieE = DefiniscoTipoTaglio(SiglaModelloE(dataInp.iModelloScelto, 134))
     End Function
 
     ''' <summary>

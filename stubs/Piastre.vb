@@ -220,6 +220,7 @@ Namespace PLT_CALCLib
             If serie = 1 Then m0 = 1 : m1 = 13
             passoL = Math.Max(1, DeltaLungh)
             For m = m0 To m1
+                If serie = 12 AndAlso Array.IndexOf(New Integer() {7, 9, 11, 12, 13, 14, 16, 18, 19, 20}, m) < 0 Then Continue For
                 serieCalc = serie
                 Dim p As Integer = passo
                 If serie = 2 And (m > 6 Or (m = 6 And (passo = 3 Or passo = 6 Or passo = 7))) Then serieCalc = 3
@@ -323,6 +324,7 @@ Namespace PLT_CALCLib
         Public Function TaglioDimensionamento(ByVal i As Integer) As Double
             If Ris(i).SerieCalc <> 12 Then Return 0
             If Taglio > 0 Then Return Taglio
+            If Ris(i).Modello >= 16 Then Return 230
             Return 134
         End Function
         Public Function NewGeo_SERIE_E(ByVal TaglioE As Double, ByVal modello As Integer, ByVal jk As Integer) As Double

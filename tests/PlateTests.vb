@@ -22,17 +22,24 @@ Public Class PlateTests
 
     <Fact>
     Sub Verification_OfASelectedUnit_GivesThatRow()
-        Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
-        Dim d() As Double = Piastra()
-        Calcola(d, dOut, sOut)
-        Dim riga As Integer = 1
-        d(24) = dOut(riga, OUTAltezzaRecup) : d(25) = dOut(riga, OUTLunghTotale)
-        Dim vOut(,) As Double = Nothing, vsOut(,) As String = Nothing
-        Assert.Equal(1, Calcola(d, vOut, vsOut))
-        For Each c In New Integer() {OUTkModello, OUTTempAriaRinnovo, OUTTempAriaEspulsa, OUTDPrinnovo, OUTDPespulsa, OUTPrezzo}
-            Assert.Equal(dOut(riga, c), vOut(0, c), 6)
+        ' Series E also takes the cut of the model's name; its XM models share their nominal
+        ' height with another model, so a height names only the other one.
+        For Each serie In New Integer() {SERIE_B, SERIE_E}
+            Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
+            Dim d() As Double = Piastra()
+            d(21) = serie
+            Dim n As Integer = Calcola(d, dOut, sOut)
+            For riga = 0 To n - 1
+                If sOut(riga, OUT_Descri).Contains("XM") Then Continue For
+                d(24) = dOut(riga, OUTAltezzaRecup) : d(25) = dOut(riga, OUTLunghTotale)
+                Dim vOut(,) As Double = Nothing, vsOut(,) As String = Nothing
+                Assert.Equal(1, Calcola(d, vOut, vsOut))
+                For Each c In New Integer() {OUTkModello, OUTTempAriaRinnovo, OUTTempAriaEspulsa, OUTDPrinnovo, OUTDPespulsa, OUTPrezzo}
+                    Assert.Equal(dOut(riga, c), vOut(0, c), 6)
+                Next
+                Assert.Equal(sOut(riga, OUT_Descri), vsOut(0, OUT_Descri))
+            Next
         Next
-        Assert.Equal(sOut(riga, OUT_Descri), vsOut(0, OUT_Descri))
     End Sub
 
     <Fact>

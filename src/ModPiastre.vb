@@ -206,14 +206,9 @@ Module ModPiastre
     ''' Customer-specific price list, by the rule ScontoForDll applies.
     ''' </summary>
     Sub ScontiDedicati(ByVal CodiceCliente As Integer)
-        Select Case CodiceCliente
-            Case 493, 3519, 3801
-                IPLTCalc.ScMo = CodiceCliente
-            Case 501, 594, 1553, 3141
-                IPLTCalc.ScMo = 594
-            Case Else
-                IPLTCalc.ScMo = 0
-        End Select
+        Dim d_sc(InfoCalc) As Double
+        d_sc(Cod_clie) = CodiceCliente
+        ScontoForDll_Clie(0, 0, d_sc)
     End Sub
 
     Function AdeguaFianco(ByVal kFianco As Integer, ByVal FiancoSelected As Integer, ByVal kSerie As Integer, ByVal kModello As Integer) As Integer

@@ -106,12 +106,8 @@ Module ModServ
     ''' Currency name shown with the results, by commercial group.
     ''' </summary>
     Function NomeValuta(ByVal kValuta As Integer) As String
-        Select Case NomeValutaCPQ(kValuta)
-            Case "EUR"
-                NomeValuta = "EURO"
-            Case Else
-                NomeValuta = NomeValutaCPQ(kValuta)
-        End Select
+        NomeValuta = NomeValutaCPQ(kValuta)
+        If NomeValuta = "EUR" Then NomeValuta = "EURO"
     End Function
 
     ''' <summary>

@@ -11,17 +11,17 @@ Public Module ModRotaLib
     ''' <summary>Returned by SeleRota when no wheel meets the limits.</summary>
     Public Const NESSUNA_RUOTA As Integer = 951
 
-    Private Function Psat(ByVal T As Double) As Double
+    Friend Function Psat(ByVal T As Double) As Double
         If T >= 0 Then Return 611.2 * Math.Exp(17.62 * T / (243.12 + T))
         Return 611.2 * Math.Exp(22.46 * T / (272.62 + T))
     End Function
 
-    Private Function X(ByVal P As Double, ByVal T As Double, ByVal UR As Double) As Double
+    Friend Function X(ByVal P As Double, ByVal T As Double, ByVal UR As Double) As Double
         Dim pv As Double = UR / 100 * Psat(T)
         Return 0.622 * pv / (P - pv)
     End Function
 
-    Private Function UR(ByVal P As Double, ByVal T As Double, ByVal xx As Double) As Double
+    Friend Function UR(ByVal P As Double, ByVal T As Double, ByVal xx As Double) As Double
         Return Math.Min(100, 100 * xx * P / ((0.622 + xx) * Psat(T)))
     End Function
 

@@ -51,23 +51,17 @@ Namespace PLT_CALCLib
             Return 0
         End Function
 
-        Private Shared Function Psat(ByVal T As Double) As Double
-            If T >= 0 Then Return 611.2 * Math.Exp(17.62 * T / (243.12 + T))
-            Return 611.2 * Math.Exp(22.46 * T / (272.62 + T))
-        End Function
-
         Private Function Pa() As Double
             If PressioneAtmosferica > 0 Then Return PressioneAtmosferica * 100
             Return 101325
         End Function
 
         Private Function X(ByVal T As Double, ByVal UR As Double) As Double
-            Dim pv As Double = UR / 100 * Psat(T)
-            Return 0.622 * pv / (Pa() - pv)
+            Return ModRotaLib.X(Pa(), T, UR)
         End Function
 
         Private Function UR(ByVal T As Double, ByVal xx As Double) As Double
-            Return Math.Min(100, 100 * xx * Pa() / ((0.622 + xx) * Psat(T)))
+            Return ModRotaLib.UR(Pa(), T, xx)
         End Function
 
         ' Cross-flow effectiveness, both fluids unmixed.

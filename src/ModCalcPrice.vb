@@ -699,6 +699,8 @@ Module ModCalcPrice
                 TornaMateriale = 4
             Case "AC"
                 TornaMateriale = 5
+            Case "AH"
+                TornaMateriale = 6
 
             Case Else
                 TornaMateriale = 0

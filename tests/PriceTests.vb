@@ -23,11 +23,15 @@ Public Class PriceTests
         Dim d() As Double = Ruota()
         d(75) = 0.9 : d(77) = 0.8
         Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
-        Dim n As Integer = Calcola(d, dOut, sOut)
+        Dim n As Integer
         Dim p As Double
-        For i = 0 To n - 1
-            Assert.Equal(0, Prezzo(sOut(i, 0), Sconti(d, False), p))
-            Assert.Equal(dOut(i, OUTROTAPrezzo), p)
+        For Each materiale In New Integer() {MATROTA_AH, MATROTA_AL}
+            d(23) = materiale
+            n = Calcola(d, dOut, sOut)
+            For i = 0 To n - 1
+                Assert.Equal(0, Prezzo(sOut(i, 0), Sconti(d, False), p))
+                Assert.Equal(dOut(i, OUTROTAPrezzo), p)
+            Next
         Next
         Dim s() As Double = Sconti(d, False)
         s(CodGruppo) = GR_INGHILTERRA

@@ -42,7 +42,8 @@ Module ModPiastre
 
     ''' <summary>
     ''' Model of the chosen series whose nominal height (the size in its name: "07" 700 mm, "75"
-    ''' 750 mm) equals dInp(24); 0 when none does.
+    ''' 750 mm) equals dInp(24); 0 when none does. A series E model has the height of the B model
+    ''' whose code it reuses (12XM is B16, 1600 mm), not the one its name starts with.
     ''' </summary>
     Function TornoModelloFissato() As Integer
         Dim k As Integer
@@ -50,6 +51,7 @@ Module ModPiastre
         TornoModelloFissato = 0
         For k = 1 To MOD_B24
             n = Val(Left(SiglaModello(dataInp.Serie, dataInp.materiale, k, 0), 2))
+            If dataInp.Serie = SERIE_E And n > 0 Then n = Val(SiglaModelloB(k))
             If n > 30 Then n = n * 10 Else n = n * 100
             If n > 0 And n = dataInp.AltezzaEsterna Then
                 TornoModelloFissato = k

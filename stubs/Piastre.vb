@@ -193,7 +193,7 @@ Namespace PLT_CALCLib
         ''' <summary>
         ''' Computes the results and returns their count, cheapest first: in selection the
         ''' shortest unit of each model of the series that meets the limits, in verification the
-        ''' unit of ModelloScelto and LunghezzaScelta.
+        ''' units of ModelloScelto that share LunghezzaScelta.
         ''' </summary>
         Public Function Selezione() As Integer
             Dim serie, serieCalc, passo, m, m0, m1 As Integer
@@ -204,7 +204,7 @@ Namespace PLT_CALCLib
             If SelezioneVerifica = 2 Then
                 serieCalc = serie
                 If serie = 3 Then serie = 2
-                L = LunghezzaScelta
+                L = LunghezzaScelta / Unita()
                 If TipoLunghezzaScelta <> 1 Then L = L + 2 * TELAIO
                 r = Calcola(serie, serieCalc, ModelloScelto, passo, L)
                 If r IsNot Nothing Then Ris.Add(r)
@@ -294,8 +294,9 @@ Namespace PLT_CALCLib
         Public Function DxRinnovo(ByVal i As Integer) As Double
             Return Ris(i).Dxr
         End Function
+        ' Length of all the units together; each one is Ltot long.
         Public Function LunghezzaTotale(ByVal i As Integer) As Double
-            Return Ris(i).Ltot
+            Return Ris(i).Ltot * Unita()
         End Function
         Public Function LunghezzaAlettata(ByVal i As Integer) As Double
             Return Ris(i).Lf

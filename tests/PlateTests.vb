@@ -22,15 +22,13 @@ Public Class PlateTests
 
     <Fact>
     Sub Verification_OfASelectedUnit_GivesThatRow()
-        ' Series E also takes the cut of the model's name; its XM models share their nominal
-        ' height with another model, so a height names only the other one.
+        ' Series E also takes the cut of the model's name, and its XM models their height.
         For Each serie In New Integer() {SERIE_B, SERIE_E}
             Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
             Dim d() As Double = Piastra()
             d(21) = serie
             Dim n As Integer = Calcola(d, dOut, sOut)
             For riga = 0 To n - 1
-                If sOut(riga, OUT_Descri).Contains("XM") Then Continue For
                 d(24) = dOut(riga, OUTAltezzaRecup) : d(25) = dOut(riga, OUTLunghTotale)
                 Dim vOut(,) As Double = Nothing, vsOut(,) As String = Nothing
                 Assert.Equal(1, Calcola(d, vOut, vsOut))

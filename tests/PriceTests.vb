@@ -43,6 +43,20 @@ Public Class PriceTests
     End Sub
 
     <Fact>
+    Sub TwoUnitsInParallel_ShareTheFixedLength()
+        Dim d() As Double = Piastra()
+        d(1) = 12000 : d(2) = -10 : d(7) = 11000
+        d(17) = PARALLELO : d(18) = 2 : d(24) = 1000 : d(25) = 1300
+        Dim dOut(,) As Double = Nothing, sOut(,) As String = Nothing
+        Assert.Equal(1, Calcola(d, dOut, sOut))
+        Assert.Equal("BI AL 10 N 0650 C 1 AZ CD SC X2", sOut(0, OUT_Descri))
+        Assert.Equal(1300, dOut(0, OUTLunghTotale))
+        Dim p As Double
+        Assert.Equal(0, Prezzo(sOut(0, OUT_Descri), Sconti(d, True), p))
+        Assert.Equal(dOut(0, OUTPrezzo), p, 6)
+    End Sub
+
+    <Fact>
     Sub CustomerPassword_IsRefused()
         Dim p As Double
         Assert.Equal(2, Prezzo("BI AL 10 N 0550 C 1 AZ CD SC", New Double(21) {}, p, "CUSTOMER-1"))

@@ -127,8 +127,8 @@ Module ModCalcPrice
                         Call CodByPass_PLTCalcLib(Microsoft.VisualBasic.Left(SigliTipoTB, 7), TipoBp, kBypass, len_Bypass)
                         'The last characters are the installation code, too
                         Dim siglaPart As String
-                        siglaPart = Microsoft.VisualBasic.Left(SigliTipoTB, 2)
-                        Call CodInst_PLTCalcLib(SigliTipoTB, TipoInst, NrUnita)
+                        siglaPart = Microsoft.VisualBasic.Right(SigliTipoTB, 2)
+                        Call CodInst_PLTCalcLib(siglaPart, TipoInst, NrUnita)
                     ' Any other remainder length skips PriceCalc entirely.
                     Case Else
                         CalcPrezzoPiastra = 3
@@ -587,8 +587,9 @@ Module ModCalcPrice
             '*** inizio gestione motore
             If SiglaMot <> "" Then
                 ' SiglaMot is both the text parsed and the ByRef options output, so after this
-                ' call it holds only the characters after position 13 of the motor designation, or
-                ' "" when there are none. The second parse below reads that tail.
+                ' call it holds only the characters after position 13 of the motor designation (12
+                ' with no drive letter), or "" when there are none. The second parse below reads
+                ' that tail.
                 bRet = TornoValoriMot_Casing(SiglaMot, modello, TelaioInst, LunghezzaInst, TipoPosiz, SiglaMot)
             End If
             If bRet Then
@@ -827,8 +828,8 @@ Module ModCalcPrice
         Sigla1 = Mid(sSigla, iPosSenSul, 3)
         TipoPosiz = TornaCodicePosizione(Sigla1)
 
-        If NumCaratterz > 13 Then
-            sSiglaOpz = Microsoft.VisualBasic.Right(sSigla, NumCaratterz - 13)
+        If NumCaratterz > iPosSenSul + 2 Then
+            sSiglaOpz = Microsoft.VisualBasic.Right(sSigla, NumCaratterz - (iPosSenSul + 2))
         End If
 
         TornoValoriMot_Casing = bRet
@@ -860,10 +861,11 @@ Module ModCalcPrice
 
         NoMot = False
 
-        ' A digit in the drive position gives code 0.
+        ' A digit in the drive position means no drive letter: code 0, and the sizes start one
+        ' position earlier.
         If IsNumeric(sDrive) Then
             CodDrive = 0
-            NoMot = False
+            NoMot = True
         Else
             Select Case sDrive
                 Case "K"

@@ -100,6 +100,11 @@ Public Class PriceTests
         Assert.True(p > base)
         Assert.Equal(0, Prezzo("RI AL 1400 N 1 TN", s, p))
         Assert.True(p < base)
+        ' With no drive letter the sizes and options start one position earlier: priced as drive N.
+        Dim senzaLettera As Double
+        Assert.Equal(0, Prezzo("RI AL 1400 N 1 TR N 1500-1500 V10 MC PP", s, p))
+        Assert.Equal(0, Prezzo("RI AL 1400 N 1 TR 1500-1500 V10 MC PP", s, senzaLettera))
+        Assert.Equal(p, senzaLettera)
         Assert.Equal(253, TornaCodicePosizione("H35"))
     End Sub
 

@@ -172,6 +172,8 @@ Module Mod_ForOrdinamento
             Dim RisultatiString As Integer = 6
             ' Stays NumRis unless the write-back loop below stops at its cap.
             RisultatiUtili = NumRis
+            ' With no rows there is nothing to order, and CreaOrdine would return Nothing.
+            If NumRis = 0 Then Exit Sub
             Dim VOCreati() As VALORIORDINATI = Nothing
             Dim tembufDoubl(,) As Double
             Dim tembufStr(,) As String

@@ -18,6 +18,9 @@ Public Class PlateTests
         Assert.Equal("8419.50.80", sOut(0, OUT_TARIFF_NUMBER))
         Assert.False(String.IsNullOrEmpty(sOut(0, OUT_VER_PLT)))
         Assert.False(String.IsNullOrEmpty(sOut(0, OUT_VER_RECUBOX)))
+        ' No rows: nothing to order.
+        Ordina(dOut, sOut, OUTPrezzo, 0, n)
+        Assert.Equal(0, n)
     End Sub
 
     <Fact>

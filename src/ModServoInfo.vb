@@ -41,7 +41,7 @@ Module ModServoInfo
     ''' Same JSON shape as TornaStringaCompostaRota. Entries come in a fixed order: EUROVENTT_AAHE,
     ''' TUV, HY_REC_P when TornaHY is true, then the AHRI code.
     ''' </summary>
-    Function TornaStringaComposta(CodVAluta As Integer, kSerie As Integer, Tel_TV As Integer, OpzSig As Integer, StrAHRI As String) As String
+    Function TornaStringaComposta(CodVAluta As Integer, Tel_TV As Integer, Fia As Integer, RangeTemp As Integer, StrAHRI As String) As String
 
         'AAHE used for dehumidifiers displayed in cpq that are AHRI-Euro certified
         'HY_REC_P used for HyRec certified
@@ -61,7 +61,7 @@ Module ModServoInfo
         StrServizio = StrServizio & StrIntermedio
 
         'Se è HY metto HY_REC_P
-        If TornaHY(kSerie, Tel_TV, OpzSig) Then
+        If TornaHY(Tel_TV, Fia, RangeTemp) Then
             StrIntermedio = ",HY_REC_P"
             StrServizio = StrServizio & StrIntermedio
         End If

@@ -14,10 +14,10 @@ Public Class ServiceTests
     <Fact>
     Sub CertificationString_WithAndWithoutAhriAndHy()
         Assert.Equal("{""currency"": ""GBP"", ""certifications"": ""EUROVENTT_AAHE,TUV,HY_REC_P,AHRI1""}",
-                     TornaStringaComposta(GR_INGHILTERRA, SERIE_B, k_FIANCO_AZ, TEMP_N, "AHRI1"))
+                     TornaStringaComposta(GR_INGHILTERRA, OP_NO, k_FIANCO_AZ, TEMP_N, "AHRI1"))
         Assert.Equal("{""currency"": ""EUR"", ""certifications"": ""EUROVENTT_AAHE,TUV""}",
-                     TornaStringaComposta(GR_ITALIA, SERIE_B, k_FIANCO_AE, TEMP_N, ""))
-        Assert.DoesNotContain("HY_REC_P", TornaStringaComposta(GR_ITALIA, SERIE_B, k_FIANCO_AZ, TEMP_D, ""))
+                     TornaStringaComposta(GR_ITALIA, OP_NO, k_FIANCO_AE, TEMP_N, ""))
+        Assert.DoesNotContain("HY_REC_P", TornaStringaComposta(GR_ITALIA, OP_SI, k_FIANCO_AZ, TEMP_D, ""))
         Assert.Equal("{""currency"": ""CHF"", ""certifications"": ""EUROVENT_AARE,TUV,AHRI2""}",
                      TornaStringaCompostaRota(GR_SVIZZERA, "AHRI2"))
     End Sub

@@ -301,6 +301,7 @@ Public Class CalcBox
 
                 If Not OkCross Then
                     CalcPiastre = Err_No_Calc
+                    mdlFunctions.DB.CloseConnection()
                     Exit Function
                 End If
 
@@ -308,6 +309,7 @@ Public Class CalcBox
                     If VerificaLunghezzaBypass(sSC) = Err_Lung_Bp Then
                         CalcPiastre = Err_No_Calc
                         sOut(0, 1) = sSC
+                        mdlFunctions.DB.CloseConnection()
                         Exit Function
                     End If
                 End If

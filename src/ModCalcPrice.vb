@@ -773,7 +773,8 @@ Module ModCalcPrice
 
     ''' <summary>
     ''' Layout: drive letter at 1, four-digit height at 2-5, four-digit length at 7-10,
-    ''' three-character position at 11-13, and options after 13. Position 6 is not read.
+    ''' three-character position at 11-13, and options after 13. Position 6 is not read. With no
+    ''' drive letter (a digit at 1) each part starts one position earlier.
     ''' </summary>
     Public Function TornoValoriMot_Casing(ByVal sSigla As String, ByRef kDrive As Integer, ByRef H_mm As Double, _
                                                   ByRef L_mm As Double, ByRef TipoPosiz As Integer, ByRef sSiglaOpz As String) As Boolean

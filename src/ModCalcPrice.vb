@@ -6,8 +6,7 @@ Imports PLT_CALCLib
 Module ModCalcPrice
 
     ''' <summary>
-    ''' Model codes handed to the calculation library. TornakSerie_PLT also compares pitch codes
-    ''' against some of them.
+    ''' Model codes of series F handed to the calculation library.
     ''' </summary>
     Public Const MOD_PLT06 = 3
     Public Const MOD_PLT07 = 4
@@ -51,20 +50,20 @@ Module ModCalcPrice
 
     Public Function CalcPrezzoPiastra(ByVal sSigla As String, ByVal NumGr As Integer, ByVal d_sc() As Double, ByRef dPrice As Double) As Integer
 
-        Dim sMod As Integer
+        Dim kMat As Integer
         Dim kSerie As Integer
         Dim kPasso As Integer
         Dim kTemp As Integer
-        Dim Raff As Integer
+        Dim kMod As Integer
         Dim Batt As Integer
-        Dim Valvola As Integer
+        Dim TipoFia As Integer
         Dim OptReg As Integer
         Dim kReg As Integer
         Dim bRet As Boolean
         Dim len_Bypass As Double
         Dim LungExt As Double
         Dim nrModuli As Integer
-        Dim kBypass As Integer
+        Dim kMatSerranda As Integer
         Dim sModel As String
         Dim sSiglaEnd As String
         Dim SigliTipoTB As String
@@ -85,7 +84,7 @@ Module ModCalcPrice
         IPLTCalc = New PLT_CALCLib.Piastre()
 
         ' The option parsers set their outputs only when a code is found, so these must start at
-        ' zero. Valvola relies on the Integer default of 0.
+        ' zero. TipoFia relies on the Integer default of 0.
         Batt = 0
         OptSC = 0
         OptTV = 0
@@ -109,22 +108,22 @@ Module ModCalcPrice
 
         '____________________________________________________________________________________________
 
-        bRet = TornoValoriFissi(sSigla, sMod, Raff, kSerie, LungExt, kPasso, kTemp, nrModuli, sModel, SigliTipoTB)
+        bRet = TornoValoriFissi(sSigla, kMat, kMod, kSerie, LungExt, kPasso, kTemp, nrModuli, sModel, SigliTipoTB)
 
         If bRet Then
-            Call TornoOpzioniTel_Fia(SigliTipoTB, OptTV, OptAZ, Valvola, OptXS, sSiglaEnd)
+            Call TornoOpzioniTel_Fia(SigliTipoTB, OptTV, OptAZ, TipoFia, OptXS, sSiglaEnd)
             ' The first parse's remainder feeds the second. What is left after both goes back into
             ' SigliTipoTB and must be 0, 2, 7 or 9 characters long.
-            Call TornoOpzioniCpt_Sig(sSiglaEnd, Valvola, OptCS, OptNS, OptSC, SigliTipoTB)
+            Call TornoOpzioniCpt_Sig(sSiglaEnd, TipoFia, OptCS, OptNS, OptSC, SigliTipoTB)
             nrOfChar = Len(SigliTipoTB)
             If nrOfChar > 0 Then 'SETTORE ELETTRICO
                 Select Case nrOfChar
                     Case 7
-                        Call CodByPass_PLTCalcLib(SigliTipoTB, TipoBp, kBypass, len_Bypass)
+                        Call CodByPass_PLTCalcLib(SigliTipoTB, TipoBp, kMatSerranda, len_Bypass)
                     Case 2
                         Call CodInst_PLTCalcLib(SigliTipoTB, TipoInst, NrUnita) 'installation and NrUnita
                     Case 9
-                        Call CodByPass_PLTCalcLib(Microsoft.VisualBasic.Left(SigliTipoTB, 7), TipoBp, kBypass, len_Bypass)
+                        Call CodByPass_PLTCalcLib(Microsoft.VisualBasic.Left(SigliTipoTB, 7), TipoBp, kMatSerranda, len_Bypass)
                         'The last characters are the installation code, too
                         Dim siglaPart As String
                         siglaPart = Microsoft.VisualBasic.Right(SigliTipoTB, 2)
@@ -136,15 +135,13 @@ Module ModCalcPrice
                 End Select
             End If
             If bRet Then
-                IPLTCalc.SerrandaVerniciata = kBypass
+                IPLTCalc.SerrandaVerniciata = kMatSerranda
                 IPLTCalc.Opz_AF = 0
-                ' Damper type 4 is the AF code from TornoOpzioniTel_Fia.
-                If Valvola = 4 Then
+                If TipoFia = k_FIANCO_AF Then
                     IPLTCalc.Opz_AF = 1
                 End If
-                ' Series 12 is E. Only its four-character model picks a cut; every other series
-                ' sends 0.
-                If kSerie = 12 Then
+                ' Only the four-character model of series E picks a cut; every other series sends 0.
+                If kSerie = SERIE_E Then
                     IPLTCalc.Taglio = DefiniscoTipoTaglio(sModel)
                 Else
                     IPLTCalc.Taglio = 0
@@ -152,16 +149,16 @@ Module ModCalcPrice
 
                 'non c'è questo parametro sul bancale degli sconti e vale 9999
                 If d_sc(InfoCalc) = 9999 Then
-                    Scon = ScontoForDll_Clie(kSerie, Raff, d_sc)
+                    Scon = ScontoForDll_Clie(kSerie, kMod, d_sc)
                 Else
-                    Scon = ScontoForDll(kSerie, Raff)
+                    Scon = ScontoForDll(kSerie, kMod)
                 End If
 
                 Coeff_moltplic = 1
 
                 ' Batt, OptReg, kReg and OptSu are never changed from 0 in this method, and the
                 ' multiplier stays 1.
-                dPrice = IPLTCalc.PriceCalc(NumGr, sMod, kSerie, Batt, Raff, kPasso, kTemp, nrModuli, OptSC, OptTV, OptReg, OptXS, kReg, OptAZ, OptSu, OptCS, OptNS, TipoBp, len_Bypass, Scon, Coeff_moltplic, LungExt, Valvola, TipoInst, NrUnita) 'SETTORE ELETTRICO
+                dPrice = IPLTCalc.PriceCalc(NumGr, kMat, kSerie, Batt, kMod, kPasso, kTemp, nrModuli, OptSC, OptTV, OptReg, OptXS, kReg, OptAZ, OptSu, OptCS, OptNS, TipoBp, len_Bypass, Scon, Coeff_moltplic, LungExt, TipoFia, TipoInst, NrUnita) 'SETTORE ELETTRICO
             End If
 
         Else
@@ -213,23 +210,22 @@ Module ModCalcPrice
         Dim Sconto As Double = 0
         Dim rate As Double
         Select Case MySerie_dll
-            Case 1 ' F
+            Case SERIE_F
                 rate = d_sc(Sc_F_SL1)
-            Case 12 ' E
+            Case SERIE_E
                 rate = d_sc(Sc_E_SL1)
-                ' For E, model codes above 13 come only from the XM models (codes 16, 18, 19 and
-                ' 20).
-                If MyMod_dll > 13 Then
+                ' For E, the models above B12 are the XM models.
+                If MyMod_dll > MOD_B12 Then
                     rate = d_sc(Sc_E_SL2) 'E 20-24
                 End If
-            Case 2 ' B
+            Case SERIE_B
                 rate = d_sc(Sc_B_SL1)
-            Case 10 ' A
+            Case SERIE_A
                 rate = d_sc(Sc_A_SL1)
-            Case 3 ' Z
+            Case SERIE_Z
                 rate = d_sc(Sc_Z_SL1)
-                ' Z uses the B rate for model codes up to 6, that is MOD_PLT09 and smaller.
-                If MyMod_dll <= 6 Then
+                ' Z uses the B rate up to model B06.
+                If MyMod_dll <= MOD_B06 Then
                     rate = d_sc(Sc_B_SL1)
                 End If
             Case Else
@@ -261,20 +257,20 @@ Module ModCalcPrice
         Dim rate As Double
 
         Select Case MySerie_dll
-            Case 1 ' F
+            Case SERIE_F
                 rate = CliePass.Sc_F_SL1
-            Case 12 ' E
+            Case SERIE_E
                 rate = CliePass.Sc_E_SL1
-                If MyMod_dll > 13 Then
+                If MyMod_dll > MOD_B12 Then
                     rate = CliePass.Sc_E_SL2 'E 20-24
                 End If
-            Case 2 ' B
+            Case SERIE_B
                 rate = CliePass.Sc_B_SL1
-            Case 10 ' A
+            Case SERIE_A
                 rate = CliePass.Sc_A_SL1
-            Case 3 ' Z
+            Case SERIE_Z
                 rate = CliePass.Sc_Z_SL1
-                If MyMod_dll <= 6 Then
+                If MyMod_dll <= MOD_B06 Then
                     rate = CliePass.Sc_B_SL1
                 End If
             Case Else
@@ -326,61 +322,59 @@ Module ModCalcPrice
     ''' Example: an ending of "VS250" gives k_Mat 1, k_BpDll 1 and LungBP 250.
     ''' </summary>
     Private Sub CodByPass_PLTCalcLib(ByVal sSiglaOpz As String, ByRef k_BpDll As Integer, ByRef k_Mat As Integer, ByRef LungBP As Double)
-        Dim PartAlette As String
         Dim PartMateEta As String
         Dim PartMateEtaMate As String
-        Dim MateBP As String
+        Dim TipoBP As String
         Dim Materiale As String
 
-        PartAlette = Microsoft.VisualBasic.Left(sSiglaOpz, 2)
         PartMateEta = Microsoft.VisualBasic.Right(sSiglaOpz, 5)
         PartMateEtaMate = Microsoft.VisualBasic.Left(PartMateEta, 2)
         Materiale = Microsoft.VisualBasic.Left(PartMateEtaMate, 1)
         Select Case Materiale
-            Case "B" 'Bypass
-                k_Mat = 0
-            Case "V" 'Bypass
-                k_Mat = 1
-            Case "F" 'Bypass
-                k_Mat = 2
-            Case "Z" 'Bypass
-                k_Mat = 3
+            Case "B"
+                k_Mat = ALLUMINIO
+            Case "V"
+                k_Mat = ALL_VERNICIATO
+            Case "F"
+                k_Mat = ALL_NOPP
+            Case "Z"
+                k_Mat = ALL_VERNICIATO_NOPP
             Case Else
-                k_Mat = 0
+                k_Mat = ALLUMINIO
         End Select
 
-        MateBP = Microsoft.VisualBasic.Right(PartMateEtaMate, 1)
+        TipoBP = Microsoft.VisualBasic.Right(PartMateEtaMate, 1)
         ' Val stops at the first non-digit and gives 0 when there is none.
         LungBP = Val(Microsoft.VisualBasic.Right(PartMateEta, 3))
-        Select Case MateBP
+        Select Case TipoBP
             Case "S"
-                k_BpDll = 1
+                k_BpDll = BS_BP
             Case "P"
-                k_BpDll = 2
+                k_BpDll = BP_BP
             Case "D"
-                k_BpDll = 5
+                k_BpDll = BD_BP
             Case "C"
-                k_BpDll = 3
+                k_BpDll = BC_BP
             Case "E"
-                k_BpDll = 6
+                k_BpDll = BE_BP
             Case "N"
-                k_BpDll = 7
+                k_BpDll = BN_BP
             Case "Z"
-                k_BpDll = 4
+                k_BpDll = BZ_BP
             Case "R"
-                k_BpDll = Sc_WA_SL2 'WR
+                k_BpDll = BR_BP
             Case "I"
-                k_BpDll = InfoCalc  'WS
+                k_BpDll = BI_BP
             Case "G" 'NewDesign
-                k_BpDll = 22
+                k_BpDll = BG_BP
             Case "T" 'NewDesign
-                k_BpDll = 23
+                k_BpDll = BT_BP
             Case "H" 'NewDesign
-                k_BpDll = 24
+                k_BpDll = BH_BP
             Case "K" 'NewDesign
-                k_BpDll = 25
+                k_BpDll = BK_BP
             Case Else
-                k_BpDll = 0
+                k_BpDll = NO_BP
         End Select
 
     End Sub
@@ -391,21 +385,21 @@ Module ModCalcPrice
         Dim NumCaratterz As Integer
         Dim nrC As Integer
         Dim i As Integer
-        Dim alpha As Integer
+        Dim TestAcqua As Integer
 
         sSiglaEnd = ""
         nrC = 0
         NumCaratterz = 0
-        alpha = 0
+        TestAcqua = 0
         NumCaratterz = Len(sSiglaOpz)
 
         If InStr(sSiglaOpz, "CS") > 0 Then
             MyOptCS = 1
             nrC = nrC + 1
         End If
-        ' With no CS and damper type 0, 1 or 2, two more characters are cut from the front of the
+        ' With no CS and no side panel, AZ or AR, two more characters are cut from the front of the
         ' remainder.
-        If TipoFia <= 2 And MyOptCS = 0 Then
+        If TipoFia <= k_FIANCO_AR And MyOptCS = 0 Then
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "NS") > 0 Then
@@ -415,24 +409,24 @@ Module ModCalcPrice
         ' A trailing T is dropped before SC/DC/SV are looked for, and it raises their code by
         ' three: SCT gives 4, DCT 5, SVT 6. CS and NS were checked with the T still on.
         If Microsoft.VisualBasic.Right(sSiglaOpz, 1) = "T" Then
-            alpha = 1
+            TestAcqua = 1
             sSiglaOpz = Microsoft.VisualBasic.Strings.Left(sSiglaOpz, NumCaratterz - 1)
             NumCaratterz = Len(sSiglaOpz)
         End If
 
         If InStr(sSiglaOpz, "SC") > 0 Then
             MyOptSC = 1
-            If alpha = 1 Then MyOptSC = 4
+            If TestAcqua = 1 Then MyOptSC = 4
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "DC") > 0 Then
             MyOptSC = 2
-            If alpha = 1 Then MyOptSC = 5
+            If TestAcqua = 1 Then MyOptSC = 5
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "SV") > 0 Then
             MyOptSC = 3
-            If alpha = 1 Then MyOptSC = 6
+            If TestAcqua = 1 Then MyOptSC = 6
             nrC = nrC + 1
         End If
         ' When several of these are present the last match wins. SM always resets to 0 but is
@@ -481,19 +475,19 @@ Module ModCalcPrice
         End If
         If InStr(sSiglaOpz, "AZ") > 0 Then
             MyOptAZ = 1
-            TipoFia = 1
+            TipoFia = k_FIANCO_AZ
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "AR") > 0 Then
-            TipoFia = 2
+            TipoFia = k_FIANCO_AR
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "AE") > 0 Then
-            TipoFia = 3
+            TipoFia = k_FIANCO_AE
             nrC = nrC + 1
         End If
         If InStr(sSiglaOpz, "AF") > 0 Then
-            TipoFia = 4
+            TipoFia = k_FIANCO_AF
             nrC = nrC + 1
         End If
         i = nrC * 2
@@ -511,17 +505,17 @@ Module ModCalcPrice
 
         Dim NumCaratterz As Integer
         Dim nrC As Integer
-        Dim Reset As Integer
-        Dim pos As Integer
+        Dim PosMC As Integer
+        Dim PosRC As Integer
 
         nrC = 0
         NumCaratterz = 0
         NumCaratterz = Len(sSigla)
 
-        pos = InStr(sSigla, "RC")
-        Reset = InStr(sSigla, "MC")
+        PosRC = InStr(sSigla, "RC")
+        PosMC = InStr(sSigla, "MC")
 
-        If pos > 0 Or Reset > 0 Then
+        If PosRC > 0 Or PosMC > 0 Then
             MotCablato = 1
             nrC = nrC + 1
         End If
@@ -550,38 +544,38 @@ Module ModCalcPrice
         Dim rate As Double
         Dim bRet As Boolean = True
 
-        Dim phi As Double
-        Dim ADll As Double
-        Dim BDll As Double
-        Dim CDll As Double
-        Dim Verde As Double
-        Dim MoltAlte As Double
-        Dim EffDll As Double
+        Dim Rota_P As Double
+        Dim Rota_H As Double
+        Dim Rota_L As Double
+        Dim Rota_Prof As Double
+        Dim PrezzoBase As Double
+        Dim PowerDrive As Double
+        Dim PowerNeed As Double
         Dim Diametro As Double
-        Dim TelaioInst As Double
-        Dim LunghezzaInst As Double
+        Dim H_mm As Double
+        Dim L_mm As Double
 
-        Dim num_fascia_A As Integer
-        Dim num_fascia_B As Integer
+        Dim KV_Drive As Integer
+        Dim KF_Drive As Integer
         Dim TipoTelaio As Integer
-        Dim MatTelaio As Integer
+        Dim kMatTel As Integer
         Dim TelTP As Integer
-        Dim TelaioMotore As Integer
-        Dim IndirettiL As Integer
+        Dim MotCablato As Integer
+        Dim OpzCinghia As Integer
         Dim checkBox As Integer 'true or false
         Dim TipoPosiz As Integer
-        Dim MatTel As Integer
+        Dim kMat As Integer
         Dim PasForLib As Integer
-        Dim modello As Integer
+        Dim kDrive As Integer
         Dim TipoRotore As Integer
         Dim NrSettori As Integer
         Dim SiglaMot As String = ""
 
         ' Returns 3 for any parse failure, leaving dPrice unchanged.
         CalcPrezzoRotativo = 0
-        TelaioMotore = 0
+        MotCablato = 0
 
-        bRet = TornoValoriFissiRuota(sSigla, MatTel, Diametro, PasForLib, NrSettori, MatTelaio, TelTP, TipoTelaio, TipoRotore, SiglaMot)
+        bRet = TornoValoriFissiRuota(sSigla, kMat, Diametro, PasForLib, NrSettori, kMatTel, TelTP, TipoTelaio, TipoRotore, SiglaMot)
 
         If bRet Then
             '*** inizio gestione motore
@@ -590,38 +584,38 @@ Module ModCalcPrice
                 ' call it holds only the characters after position 13 of the motor designation (12
                 ' with no drive letter), or "" when there are none. The second parse below reads
                 ' that tail.
-                bRet = TornoValoriMot_Casing(SiglaMot, modello, TelaioInst, LunghezzaInst, TipoPosiz, SiglaMot)
+                bRet = TornoValoriMot_Casing(SiglaMot, kDrive, H_mm, L_mm, TipoPosiz, SiglaMot)
             End If
             If bRet Then
 
-                ' TelaioMotore and IndirettiL stay 0 unless the option tail carries a code.
-                If SiglaMot <> "" Then TornoValoriMot_Casing(SiglaMot, TelaioMotore, IndirettiL)
+                ' MotCablato and OpzCinghia stay 0 unless the option tail carries a code.
+                If SiglaMot <> "" Then TornoValoriMot_Casing(SiglaMot, MotCablato, OpzCinghia)
 
                 ' The casing sizes go to the geometry only when they differ from a square casing
                 ' of side Diametro + 100. Example: Diametro 1000 with H 1100 and L 1100 gives
                 ' checkBox 0 and both sizes reset to 0, while H 1200 keeps them.
-                If TelaioInst <> LunghezzaInst Then
+                If H_mm <> L_mm Then
                     checkBox = 1
-                ElseIf TelaioInst <> Diametro + 100 Then
+                ElseIf H_mm <> Diametro + 100 Then
                     checkBox = 1
                 Else
                     checkBox = 0
                 End If
 
                 If checkBox = 0 Then
-                    TelaioInst = 0
-                    LunghezzaInst = 0
+                    H_mm = 0
+                    L_mm = 0
                 End If
 
-                Call GeoRotaNew(TipoRotore, Diametro, MatTel, PasForLib, TipoTelaio, MatTelaio, TelTP, modello, TelaioMotore, TipoPosiz, TelaioInst, LunghezzaInst, IndirettiL, phi, ADll, BDll, CDll, Verde, MoltAlte, EffDll, num_fascia_A, num_fascia_B)
+                Call GeoRotaNew(TipoRotore, Diametro, kMat, PasForLib, TipoTelaio, kMatTel, TelTP, kDrive, MotCablato, TipoPosiz, H_mm, L_mm, OpzCinghia, Rota_P, Rota_H, Rota_L, Rota_Prof, PrezzoBase, PowerDrive, PowerNeed, KV_Drive, KF_Drive)
 
                 'commercial rate
-                rate = SetValoriCommercialiNew(MatTel, Diametro, d_sc)
+                rate = SetValoriCommercialiNew(kMat, Diametro, d_sc)
 
                 Dim PrezzoEuro As Double
 
-                ' Verde comes from GeoRotaNew, so that call must run first.
-                PrezzoEuro = Verde * rate * 5.48
+                ' PrezzoBase comes from GeoRotaNew, so that call must run first.
+                PrezzoEuro = PrezzoBase * rate * 5.48
 
                 Dim TotPrice As Double
 
@@ -691,17 +685,17 @@ Module ModCalcPrice
 
         Select Case str
             Case "AL"
-                TornaMateriale = 1
+                TornaMateriale = MATROTA_AL
             Case "AR"
-                TornaMateriale = 2
+                TornaMateriale = MATROTA_AR
             Case "AT"
-                TornaMateriale = 3
+                TornaMateriale = MATROTA_AT
             Case "AZ"
-                TornaMateriale = 4
+                TornaMateriale = MATROTA_AZ
             Case "AC"
-                TornaMateriale = 5
+                TornaMateriale = MATROTA_AC
             Case "AH"
-                TornaMateriale = 6
+                TornaMateriale = MATROTA_AH
 
             Case Else
                 TornaMateriale = 0
@@ -713,13 +707,13 @@ Module ModCalcPrice
 
         Select Case str
             Case "T"
-                TornakMatTel = 0
+                TornakMatTel = MAT_TEL_ZN
             Case "V"
-                TornakMatTel = 1
+                TornakMatTel = MAT_TEL_TV
             Case "Z"
-                TornakMatTel = 2
+                TornakMatTel = MAT_TEL_ALU
             Case "I", "X"
-                TornakMatTel = 3
+                TornakMatTel = MAT_TEL_IX
             Case Else
                 TornakMatTel = 0
         End Select
@@ -730,15 +724,15 @@ Module ModCalcPrice
 
         Select Case str
             Case "N"
-                TornakPassoRota = 1
+                TornakPassoRota = RPASSO_N
             Case "E"
-                TornakPassoRota = 2
+                TornakPassoRota = RPASSO_E
             Case "C"
-                TornakPassoRota = 3
+                TornakPassoRota = RPASSO_C
             Case "M"
-                TornakPassoRota = 4
+                TornakPassoRota = RPASSO_M
             Case "L"
-                TornakPassoRota = 5
+                TornakPassoRota = RPASSO_L
             Case Else
                 TornakPassoRota = 0
         End Select
@@ -865,28 +859,28 @@ Module ModCalcPrice
         ' A digit in the drive position means no drive letter: code 0, and the sizes start one
         ' position earlier.
         If IsNumeric(sDrive) Then
-            CodDrive = 0
+            CodDrive = DU_NONE
             NoMot = True
         Else
             Select Case sDrive
                 Case "K"
-                    CodDrive = 1
+                    CodDrive = DU_CONST_RPM
                 Case "R"
-                    CodDrive = 2
+                    CodDrive = DU_MINIMAX
                 Case "V"
-                    CodDrive = 3
+                    CodDrive = DU_MOTOR_ONLY
                 Case "U"
-                    CodDrive = 4
+                    CodDrive = DU_MONOFASE
                 Case "E"
-                    CodDrive = 5 'non si usa
+                    CodDrive = DU_EMOTRON 'non si usa
                 Case "J"
-                    CodDrive = 6 'non si usa
+                    CodDrive = DU_OJ 'non si usa
                 Case "L"
-                    CodDrive = 7
+                    CodDrive = DU_MOTOR_ONLY_UL
                 Case "O"
-                    CodDrive = 8
+                    CodDrive = DU_OJ_UL
                 Case Else
-                    CodDrive = 0
+                    CodDrive = DU_NONE
             End Select
         End If
         TornaCodDrive = CodDrive
@@ -1023,7 +1017,6 @@ Module ModCalcPrice
         Dim iPosS As Integer
         Dim iPosM As Integer
         Dim iPosT As Integer
-        Dim iPosNs As Integer
         Dim iadd As Integer
         Dim NumCaratterz As Integer
         Dim Sigla1 As String
@@ -1045,11 +1038,11 @@ Module ModCalcPrice
         TipoMateriale = Mid(sSigla, 3, 2)
         Select Case TipoMateriale
             Case "AL"
-                kMat = 1
+                kMat = MATE_AL
             Case "AC"
-                kMat = 2
+                kMat = MATE_AC
             Case "AB"
-                kMat = 3
+                kMat = MATE_AB
             ' An unknown material returns False before any other field is read, leaving sModel and
             ' the options unset.
             Case Else
@@ -1067,8 +1060,6 @@ Module ModCalcPrice
             iPosM = 7 + iadd
             iPosT = 13 + iadd
 
-            iPosNs = Sc_E_SL3 + iadd
-
             Sigla1 = Mid(sSigla, iPos, iPosS)
             sModel = Sigla1
             nrM = Mid(sSigla, iPosL, 1)
@@ -1085,11 +1076,10 @@ Module ModCalcPrice
                 If kMod = 0 Then
                     bRet = False
                 Else
-                    ' A models above code 7 (from "75" upwards) are priced as series 3 with pitch
-                    ' code 8.
-                    If TipoSerie = "A" AndAlso kMod > 7 Then
-                        kPasso = 8
-                        kSerie = 3
+                    ' A models above A07 (from "75" upwards) are priced as series Z with pitch R.
+                    If TipoSerie = "A" AndAlso kMod > MOD_A07 Then
+                        kPasso = PASSO_R
+                        kSerie = SERIE_Z
                     End If
                     'nr.Moduli
                     Dim ModStr As String
@@ -1120,27 +1110,27 @@ Module ModCalcPrice
     Public Function TornaPasso_PLT(ByVal sPasso As String) As Integer
         Select Case sPasso
             Case "S"
-                TornaPasso_PLT = 4
+                TornaPasso_PLT = PASSO_CCC
             Case "N"
-                TornaPasso_PLT = 5
+                TornaPasso_PLT = PASSO_CC
             Case "C"
-                TornaPasso_PLT = 1
+                TornaPasso_PLT = PASSO_C
             Case "M"
-                TornaPasso_PLT = 2
+                TornaPasso_PLT = PASSO_M
             Case "L"
-                TornaPasso_PLT = 3
+                TornaPasso_PLT = PASSO_L
             Case "W"
-                TornaPasso_PLT = 6
+                TornaPasso_PLT = PASSO_LL
             Case "F"
-                TornaPasso_PLT = 7
+                TornaPasso_PLT = PASSO_LLL
             Case "R"
-                TornaPasso_PLT = 8
+                TornaPasso_PLT = PASSO_R
             Case "U"
-                TornaPasso_PLT = 9
+                TornaPasso_PLT = PASSO_U
             Case "T"
-                TornaPasso_PLT = 11
+                TornaPasso_PLT = PASSO_T
             Case "X"
-                TornaPasso_PLT = 10
+                TornaPasso_PLT = PASSO_X
             Case Else
                 TornaPasso_PLT = 0
         End Select
@@ -1150,13 +1140,13 @@ Module ModCalcPrice
     Public Function TornaTemp_PLT(ByVal sTemp As String) As Integer
         Select Case sTemp
             Case "N"
-                TornaTemp_PLT = 0
+                TornaTemp_PLT = TEMP_N
             Case "D"
-                TornaTemp_PLT = 1
+                TornaTemp_PLT = TEMP_D
             Case "V"
-                TornaTemp_PLT = 2
+                TornaTemp_PLT = TEMP_V
             Case "X"
-                TornaTemp_PLT = 3
+                TornaTemp_PLT = TEMP_X
             Case "Y"
                 TornaTemp_PLT = 4
             Case Else
@@ -1169,27 +1159,25 @@ Module ModCalcPrice
 
         Select Case strSerie
             Case "F"
-                TornakSerie_PLT = 1
+                TornakSerie_PLT = SERIE_F
             Case "B"
                 Select Case strMod
                     Case "03", "04", "05"
-                        TornakSerie_PLT = 2
+                        TornakSerie_PLT = SERIE_B
                     Case "06"
                         Select Case kPasso
-                            ' Here the model constants serve as pitch codes 3, 6 and 7, which
-                            ' TornaPasso_PLT returns for L, W and F.
-                            Case MOD_PLT06, MOD_PLT09, MOD_PLT10
-                                TornakSerie_PLT = 3
+                            Case PASSO_L, PASSO_LL, PASSO_LLL
+                                TornakSerie_PLT = SERIE_Z
                             Case Else
-                                TornakSerie_PLT = 2
+                                TornakSerie_PLT = SERIE_B
                         End Select
                     Case Else
-                        TornakSerie_PLT = 3
+                        TornakSerie_PLT = SERIE_Z
                 End Select
             Case "A"
-                TornakSerie_PLT = 10
+                TornakSerie_PLT = SERIE_A
             Case "E"
-                TornakSerie_PLT = 12
+                TornakSerie_PLT = SERIE_E
             Case Else
                 TornakSerie_PLT = 0
         End Select
@@ -1228,65 +1216,64 @@ Module ModCalcPrice
                 End Select
 
             ' Codes follow size order, so "75" falls between "07" and "08", and "85" between "08"
-            ' and "09". Above MOD_PLT24 the values 14 to 20 are written with the discount index
-            ' constants; only their numbers count.
+            ' and "09".
             Case "B", "A"
                 Select Case sMod
                     Case "03"
-                        CodModello_PLTCalcLib = MOD_PLT06
+                        CodModello_PLTCalcLib = MOD_B03
                     Case "04"
-                        CodModello_PLTCalcLib = MOD_PLT07
+                        CodModello_PLTCalcLib = MOD_B04
                     Case "05"
-                        CodModello_PLTCalcLib = MOD_PLT08
+                        CodModello_PLTCalcLib = MOD_B05
                     Case "06"
-                        CodModello_PLTCalcLib = MOD_PLT09
+                        CodModello_PLTCalcLib = MOD_B06
                     Case "07"
-                        CodModello_PLTCalcLib = MOD_PLT10
+                        CodModello_PLTCalcLib = MOD_B07
                     Case "75"
-                        CodModello_PLTCalcLib = MOD_PLT12
+                        CodModello_PLTCalcLib = MOD_B75
                     Case "08"
-                        CodModello_PLTCalcLib = MOD_PLT14
+                        CodModello_PLTCalcLib = MOD_B08
                     Case "85"
-                        CodModello_PLTCalcLib = MOD_PLT16
+                        CodModello_PLTCalcLib = MOD_B85
                     Case "09"
-                        CodModello_PLTCalcLib = MOD_PLT18
+                        CodModello_PLTCalcLib = MOD_B09
                     Case "10"
-                        CodModello_PLTCalcLib = MOD_PLT20
+                        CodModello_PLTCalcLib = MOD_B10
                     Case "12"
-                        CodModello_PLTCalcLib = MOD_PLT24
+                        CodModello_PLTCalcLib = MOD_B12
                     Case "14"
-                        CodModello_PLTCalcLib = Sc_E_SL3
+                        CodModello_PLTCalcLib = MOD_B14
                     Case "15"
-                        CodModello_PLTCalcLib = Sc_WR_SL1
+                        CodModello_PLTCalcLib = MOD_B15
                     Case "16"
-                        CodModello_PLTCalcLib = Sc_WR_SL2
+                        CodModello_PLTCalcLib = MOD_B16
                     Case "17"
-                        CodModello_PLTCalcLib = Sc_WS_SL1
+                        CodModello_PLTCalcLib = MOD_B17
                     Case "18"
-                        CodModello_PLTCalcLib = Sc_WS_SL2
+                        CodModello_PLTCalcLib = MOD_B18
                     Case "20"
-                        CodModello_PLTCalcLib = Sc_WA_SL1
+                        CodModello_PLTCalcLib = MOD_B20
                     Case "24"
-                        CodModello_PLTCalcLib = Sc_WA_SL2
+                        CodModello_PLTCalcLib = MOD_B24
                 End Select
             Case "E"
                 Select Case sMod
                     Case "0806", "0807"
-                        CodModello_PLTCalcLib = MOD_PLT14
+                        CodModello_PLTCalcLib = MOD_B08
                     Case "0907", "0908"
-                        CodModello_PLTCalcLib = MOD_PLT18
+                        CodModello_PLTCalcLib = MOD_B09
                     Case "1008", "1009"
-                        CodModello_PLTCalcLib = MOD_PLT20
+                        CodModello_PLTCalcLib = MOD_B10
                     Case "1210", "1211"
-                        CodModello_PLTCalcLib = MOD_PLT24
+                        CodModello_PLTCalcLib = MOD_B12
                     Case "12XM"
-                        CodModello_PLTCalcLib = Sc_WR_SL2
+                        CodModello_PLTCalcLib = MOD_B16
                     Case "14XM"
-                        CodModello_PLTCalcLib = Sc_WS_SL2
+                        CodModello_PLTCalcLib = MOD_B18
                     Case "16XM"
-                        CodModello_PLTCalcLib = Sc_WA_SL1
+                        CodModello_PLTCalcLib = MOD_B20
                     Case "20XM"
-                        CodModello_PLTCalcLib = Sc_WA_SL2
+                        CodModello_PLTCalcLib = MOD_B24
                 End Select
             Case Else
                 CodModello_PLTCalcLib = 0

@@ -112,9 +112,9 @@ Public Class PriceTests
     Sub CustomerRates_FollowSeriesModelAndCustomer()
         IPLTCalc = New PLT_CALCLib.Piastre
         CliePass = New DatiCliente With {.Sc_B_SL1 = 0.8, .Sc_Z_SL1 = 0.7, .Sc_E_SL1 = 0.6, .Sc_E_SL2 = 0.5, .NumeMktArch = 1553}
-        Assert.Equal(0.8, ScontoForDll(SERIE_Z, MOD_PLT09))
-        Assert.Equal(0.7, ScontoForDll(SERIE_Z, MOD_PLT10))
-        Assert.Equal(0.5, ScontoForDll(SERIE_E, 16))
+        Assert.Equal(0.8, ScontoForDll(SERIE_Z, MOD_B06))
+        Assert.Equal(0.7, ScontoForDll(SERIE_Z, MOD_B07))
+        Assert.Equal(0.5, ScontoForDll(SERIE_E, MOD_B16))
         Assert.Equal(594, IPLTCalc.ScMo)
         CliePass.NumeMktArch = 3519
         Assert.Equal(1, ScontoForDll(SERIE_D, 5))

@@ -2,11 +2,11 @@ Public Class CalcBox
     Public Function CalcoloEvaporativo(ByRef dOut(,) As Double) As Integer
         Dim TempRinnovo, UmidRel, TempEspulsa, UmidRelEspulsa As Double
         Dim CalcConcluso As Integer
-        Dim iPmmHg, w_RinnovoOut, u_RelRinnovoOut, w_EspulsaOut, u_RelEspulsaOut, Eta As Double
+        Dim P_atm, w_RinnovoOut, u_RelRinnovoOut, w_EspulsaOut, u_RelEspulsaOut, Eta As Double
         Dim ExcessWater, H2O_Spruzzata As Double
         Dim PotenzaOut, OUTRapporto As Double
 
-        iPmmHg = (dataInp.iPmmHg / 760)
+        P_atm = dataInp.iPmmHg / 760
 
         TempRinnovo = dataInp.TempAriaRinnovoIN
         UmidRel = dataInp.UmidRelRinnovoIN
@@ -27,7 +27,7 @@ Public Class CalcBox
         Dim nApp As Integer
 
         Dim Qinp_r As Double
-        Dim _Qinp_e As Double
+        Dim Qinp_e As Double
 
 
         Depth = IPLTCalc.ProfonditaModelloScelto(0)
@@ -39,7 +39,7 @@ Public Class CalcBox
 
         Dim eta_dry, RTdry As Double
         Qinp_r = dataInp.iQar
-        _Qinp_e = (dataInp.iQae)
+        Qinp_e = dataInp.iQae
 
         eta_dry = IPLTCalc.Calc_DryEta_bal_designT(0)
         RTdry = IPLTCalc.Eta_dry_Qae_bal
@@ -50,11 +50,11 @@ Public Class CalcBox
         comb = 5
         DryWet = 1
 
-        CalcConcluso = CalcIEC(iPmmHg, TempRinnovo, UmidRel, _
+        CalcConcluso = CalcIEC(P_atm, TempRinnovo, UmidRel, _
                                TempEspulsa, UmidRelEspulsa, _
                                iDry, iWet, iMODevap, _
                                Depth, L_length, H_height, Heli, Quota_D, _
-                               nApp, Qinp_r, _Qinp_e, _
+                               nApp, Qinp_r, Qinp_e, _
                                eta_dry, RTdry, comb, DryWet, _
                                w_RinnovoOut, w_EspulsaOut, _
                                u_RelEspulsaOut, u_RelRinnovoOut, _
@@ -116,9 +116,9 @@ Public Class CalcBox
 
         Dim CalcConcluso As Integer
         Dim lOk As Boolean
-        Dim cODE As String
+        Dim Codice As String
         Dim code_top As String
-        Dim lKodeRec As Integer
+        Dim LunghezzaCodice As Integer
         Dim iCodGr As Double
         Dim mastersc As Boolean
 
@@ -135,7 +135,7 @@ Public Class CalcBox
         dPrice = 0
         CalcConcluso = 0
 
-        If d_sc(21) = 9999 Then
+        If d_sc(InfoCalc) = 9999 Then
             mastersc = True
             lOk = True
         End If
@@ -159,20 +159,20 @@ Public Class CalcBox
                 iCodGr = d_sc(1)
             End If
 
-            cODE = StrConv(ToglieSpazi(sSigla), vbUpperCase)
-            code_top = Left(cODE, 1)
+            Codice = StrConv(ToglieSpazi(sSigla), vbUpperCase)
+            code_top = Left(Codice, 1)
 
-            lKodeRec = Len(cODE)
+            LunghezzaCodice = Len(Codice)
 
             If code_top = "R" Then
-                If lKodeRec >= 12 Then
-                    CalcConcluso = CalcPrezzoRotativo(cODE, iCodGr, d_sc, dPrice)
+                If LunghezzaCodice >= 12 Then
+                    CalcConcluso = CalcPrezzoRotativo(Codice, iCodGr, d_sc, dPrice)
                 Else
                     CalcConcluso = 3
                 End If
             Else
-                If lKodeRec > 13 Then
-                    CalcConcluso = CalcPrezzoPiastra(cODE, iCodGr, d_sc, dPrice)
+                If LunghezzaCodice > 13 Then
+                    CalcConcluso = CalcPrezzoPiastra(Codice, iCodGr, d_sc, dPrice)
                 Else
                     CalcConcluso = 3
                 End If
@@ -345,7 +345,7 @@ Public Class CalcBox
         If NumeroRisultati > 0 And NumeroRisultati < 900 Then
 
             AssettoOut(NumeroRisultati, dOut, sOut)
-            Ordina(dOut, sOut, 28, NumeroRisultati, NumeroRisultatiEff, False)
+            Ordina(dOut, sOut, OUTPrezzo, NumeroRisultati, NumeroRisultatiEff, False)
             NumeroRisultati = NumeroRisultatiEff
 
 
@@ -580,8 +580,6 @@ Public Class CalcBox
         If dataInp.OpzXS = OP_SI Then
             If IPLTCalc.OpzioneSC = 0 Then
                 IPLTCalc.OpzioneSC = OP_SI
-            Else
-                IPLTCalc.OpzioneSC = IPLTCalc.OpzioneSC
             End If
         End If
 
@@ -591,12 +589,12 @@ Public Class CalcBox
         IPLTCalc.LatoByPass = dataInp.LatoBypass
         IPLTCalc.SerrandaVerniciata = dataInp.CodiceMaterialeSerranda
 
-        Dim PosizioneAbero, SporgAbero, SezioneAlbero As Integer
-        PosizioneAbero = dataInp.DiametroAlbero
-        SporgAbero = dataInp.SporgenzaAlbero
+        Dim DiametroAlbero, SporgAlbero, SezioneAlbero As Integer
+        DiametroAlbero = dataInp.DiametroAlbero
+        SporgAlbero = dataInp.SporgenzaAlbero
         SezioneAlbero = dataInp.SezioneAlbero
 
-        If (dataInp.CodiceMaterialeSerranda < ALL_NOPP) Then Call SceltaOpzioniAlbero(SezioneAlbero, PosizioneAbero, SporgAbero)
+        If (dataInp.CodiceMaterialeSerranda < ALL_NOPP) Then Call SceltaOpzioniAlbero(SezioneAlbero, DiametroAlbero, SporgAlbero)
 
 
         If IPLTCalc.SelezioneVerifica = SELEZIONE Then
@@ -636,90 +634,82 @@ Public Class CalcBox
     End Sub
     Private Sub AssettoOut(ByVal NumRis As Integer, _
                            ByRef dOut(,) As Double, ByRef sOut(,) As String)
-        Dim su_i As Integer
         Dim k_serie, k_mod, k_fianco, num_recu, _
             k_spacing As Integer
-        Dim Alt_reale, LunghezzaAlettata As Double
+        Dim LunghezzaAlettata As Double
         Dim QuotaVS As Double
-        Dim Lung4 As Double
+        Dim QuotaC As Double
         Dim Diagonale As Double
         Dim insieme As String
         Dim AppInseriti As Integer
         Dim code_fianco As String
         Dim i_s As Integer
-        Dim TaglioHerEffettivo As Double
-        Dim jk As Object
-        Dim LmaxASerrNew, massimo As Double
+        Dim TaglioEffettivo As Double
+        Dim jk As Integer
+        Dim QuotaSerieE, LunghTotale As Double
 
         insieme = ""
         AppInseriti = IPLTCalc.NrApp_AHU
 
 
         For i_s = 0 To NumRis - 1
-            su_i = i_s
 
-            k_serie = IPLTCalc.CodiceSerie(su_i)
-            k_mod = IPLTCalc.CodiceModello(su_i)
+            k_serie = IPLTCalc.CodiceSerie(i_s)
+            k_mod = IPLTCalc.CodiceModello(i_s)
             k_fianco = FiancoDefinito()
-            k_spacing = IPLTCalc.CodicePasso(su_i)
+            k_spacing = IPLTCalc.CodicePasso(i_s)
 
 
-            LunghezzaAlettata = Round_PerDifetto(IPLTCalc.LunghezzaAlettata(su_i))
-            Alt_reale = Round_PerDifetto(IPLTCalc.LunghezzaTotale(su_i))
-            Lung4 = IPLTCalc.QuotaC(su_i)
+            LunghezzaAlettata = Round_PerDifetto(IPLTCalc.LunghezzaAlettata(i_s))
+            QuotaC = IPLTCalc.QuotaC(i_s)
 
             dOut(i_s, OUTkModello) = k_mod
-            dOut(i_s, OUTSingDoppio) = IPLTCalc.ModelloDoppio(su_i)
-            dOut(i_s, OUTTempAriaEspulsa) = IPLTCalc.TempEspulsaOut(su_i)
-            dOut(i_s, OUTUmidRelEspulsa) = IPLTCalc.UReEspulsaOut(su_i)
-            dOut(i_s, OUTTempAriaRinnovo) = IPLTCalc.TempRinnovoOut(su_i)
-            dOut(i_s, OUTUmidRelRinnovo) = IPLTCalc.UReRinnovoOut(su_i)
-            dOut(i_s, OUTVelocitaEspulsa) = IPLTCalc.VelocitaFrontaleEspulsa(su_i)
-            dOut(i_s, OUTDPespulsa) = IPLTCalc.DPaEspulsa(su_i)
-            dOut(i_s, OUTVelocitaRinnovo) = IPLTCalc.VelocitaFrontaleRinnovo(su_i)
-            dOut(i_s, OUTDPrinnovo) = IPLTCalc.DPaRinnovo(su_i)
-            dOut(i_s, OUTCondensaEspulsa) = IPLTCalc.DxEspulsa(su_i)
-            dOut(i_s, OUTCondensaRinnovo) = IPLTCalc.DxRinnovo(su_i)
-            dOut(i_s, OUTLunghTotale) = Round_PerDifetto(IPLTCalc.LunghezzaTotale(su_i))
+            dOut(i_s, OUTSingDoppio) = IPLTCalc.ModelloDoppio(i_s)
+            dOut(i_s, OUTTempAriaEspulsa) = IPLTCalc.TempEspulsaOut(i_s)
+            dOut(i_s, OUTUmidRelEspulsa) = IPLTCalc.UReEspulsaOut(i_s)
+            dOut(i_s, OUTTempAriaRinnovo) = IPLTCalc.TempRinnovoOut(i_s)
+            dOut(i_s, OUTUmidRelRinnovo) = IPLTCalc.UReRinnovoOut(i_s)
+            dOut(i_s, OUTVelocitaEspulsa) = IPLTCalc.VelocitaFrontaleEspulsa(i_s)
+            dOut(i_s, OUTDPespulsa) = IPLTCalc.DPaEspulsa(i_s)
+            dOut(i_s, OUTVelocitaRinnovo) = IPLTCalc.VelocitaFrontaleRinnovo(i_s)
+            dOut(i_s, OUTDPrinnovo) = IPLTCalc.DPaRinnovo(i_s)
+            dOut(i_s, OUTCondensaEspulsa) = IPLTCalc.DxEspulsa(i_s)
+            dOut(i_s, OUTCondensaRinnovo) = IPLTCalc.DxRinnovo(i_s)
+            dOut(i_s, OUTLunghTotale) = Round_PerDifetto(IPLTCalc.LunghezzaTotale(i_s))
 
-            Diagonale = IPLTCalc.AltezzaModelloScelto(su_i)
+            Diagonale = IPLTCalc.AltezzaModelloScelto(i_s)
 
 
-            TaglioHerEffettivo = 0
+            TaglioEffettivo = 0
 
             If (k_serie = SERIE_E) Then
-                If (IPLTCalc.SelezioneVerifica = VERIFICA) Then
-                    TaglioHerEffettivo = IPLTCalc.TaglioDimensionamento(su_i)
-                Else
-                    TaglioHerEffettivo = IPLTCalc.TaglioDimensionamento(su_i)
-
-                End If
+                TaglioEffettivo = IPLTCalc.TaglioDimensionamento(i_s)
             End If
 
-            dOut(i_s, OUT_TaglioE) = TaglioHerEffettivo
+            dOut(i_s, OUT_TaglioE) = TaglioEffettivo
             dOut(i_s, OUTAltezzaRecup) = Diagonale
             dOut(i_s, OUTLunghAlettata) = LunghezzaAlettata
-            dOut(i_s, OUTLunghByPass) = IPLTCalc.LunghezzaByPass(su_i)
-            dOut(i_s, OUTDp_ByPass) = IPLTCalc.DP_ByPass(su_i)
-            dOut(i_s, OUTPotenza) = IPLTCalc.Potenza(su_i)
-            dOut(i_s, OutPercSupBrinEspulsa) = IPLTCalc.PercentFrostEspulsa(su_i)
-            dOut(i_s, OutPercSupBrinRinnovo) = IPLTCalc.PercentFrostRinnovo(su_i)
-            dOut(i_s, OUTPrezzo) = IPLTCalc.Prezzo(su_i)
-            dOut(i_s, OUTRendimento) = IPLTCalc.Rendimento(su_i)
-            dOut(i_s, OUTRappTemp) = IPLTCalc.TemperatureRatio(su_i)
-            dOut(i_s, OUTDryEta) = IPLTCalc.EtaDry(su_i)
-            dOut(i_s, OUTDryRappTemp) = IPLTCalc.RTdry(su_i)
-            dOut(i_s, OUTBrinaStartTemp) = IPLTCalc.TempStartFrost(su_i)
+            dOut(i_s, OUTLunghByPass) = IPLTCalc.LunghezzaByPass(i_s)
+            dOut(i_s, OUTDp_ByPass) = IPLTCalc.DP_ByPass(i_s)
+            dOut(i_s, OUTPotenza) = IPLTCalc.Potenza(i_s)
+            dOut(i_s, OutPercSupBrinEspulsa) = IPLTCalc.PercentFrostEspulsa(i_s)
+            dOut(i_s, OutPercSupBrinRinnovo) = IPLTCalc.PercentFrostRinnovo(i_s)
+            dOut(i_s, OUTPrezzo) = IPLTCalc.Prezzo(i_s)
+            dOut(i_s, OUTRendimento) = IPLTCalc.Rendimento(i_s)
+            dOut(i_s, OUTRappTemp) = IPLTCalc.TemperatureRatio(i_s)
+            dOut(i_s, OUTDryEta) = IPLTCalc.EtaDry(i_s)
+            dOut(i_s, OUTDryRappTemp) = IPLTCalc.RTdry(i_s)
+            dOut(i_s, OUTBrinaStartTemp) = IPLTCalc.TempStartFrost(i_s)
             dOut(i_s, OUTFiancoSelected) = AdeguaFianco(k_fianco, _
-                           IPLTCalc.OpzioneFiancoSelected(su_i), k_serie, _
+                           IPLTCalc.OpzioneFiancoSelected(i_s), k_serie, _
                            k_mod)
-            dOut(i_s, OUTNumeroRecup) = IPLTCalc.NumeroRecuperatori(su_i)
+            dOut(i_s, OUTNumeroRecup) = IPLTCalc.NumeroRecuperatori(i_s)
 
             num_recu = dOut(i_s, OUTNumeroRecup)
-            dOut(i_s, OUTNumModul) = IPLTCalc.NumeroModuli(su_i)
+            dOut(i_s, OUTNumModul) = IPLTCalc.NumeroModuli(i_s)
 
-            dOut(i_s, OUTPeso) = IPLTCalc.PesoTotale(su_i)
-            massimo = Round_PerDifetto(dOut(i_s, OUTLunghTotale))
+            dOut(i_s, OUTPeso) = IPLTCalc.PesoTotale(i_s)
+            LunghTotale = Round_PerDifetto(dOut(i_s, OUTLunghTotale))
 
             Select Case dataInp.TipoByPass
 
@@ -735,26 +725,26 @@ Public Class CalcBox
 
             If (k_serie = SERIE_E) Then
                 For jk = E_E To E_C
-                    LmaxASerrNew = IPLTCalc.NewGeo_SERIE_E(TaglioHerEffettivo, k_mod, jk)
+                    QuotaSerieE = IPLTCalc.NewGeo_SERIE_E(TaglioEffettivo, k_mod, jk)
 
                     Select Case jk
                         Case E_E
-                            dOut(i_s, OUTDiagonale) = LmaxASerrNew
+                            dOut(i_s, OUTDiagonale) = QuotaSerieE
                         Case E_E4
-                            dOut(i_s, OUTAltezzaRecup) = LmaxASerrNew
+                            dOut(i_s, OUTAltezzaRecup) = QuotaSerieE
                         Case E_B1
-                            dOut(i_s, OUTQuotaB7_SerieE) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaB7_SerieE) = QuotaSerieE
                             Diagonale = dOut(i_s, OUTQuotaB7_SerieE)
                         Case E_B
-                            dOut(i_s, OUTQuotaB6_SerieE) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaB6_SerieE) = QuotaSerieE
                         Case E_E3
-                            dOut(i_s, OUTQuotaH_SerieE) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaH_SerieE) = QuotaSerieE
                         Case E_D
-                            dOut(i_s, OUTQuotaD_SerieE) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaD_SerieE) = QuotaSerieE
                         Case E_D1
-                            dOut(i_s, OUTQuotaD3_SerieE) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaD3_SerieE) = QuotaSerieE
                         Case E_C
-                            dOut(i_s, OUTQuotaC) = LmaxASerrNew
+                            dOut(i_s, OUTQuotaC) = QuotaSerieE
 
                     End Select
 
@@ -762,13 +752,13 @@ Public Class CalcBox
 
 
             Else
-                dOut(i_s, OUTDiagonale) = IPLTCalc.DiagonaleModelloScelto(su_i)
-                dOut(i_s, OUTQuotaC) = IPLTCalc.QuotaC(su_i)
+                dOut(i_s, OUTDiagonale) = IPLTCalc.DiagonaleModelloScelto(i_s)
+                dOut(i_s, OUTQuotaC) = IPLTCalc.QuotaC(i_s)
             End If
 
             If dataInp.TipoByPass > NO_BP Then
                 AppInseriti = 1
-                dOut(i_s, OUTVeloByPass) = IPLTCalc.NewVelocitaSerranda(k_mod, k_serie, dOut(i_s, OUTNumeroRecup), AppInseriti, IPLTCalc.LunghezzaByPass(su_i), TaglioHerEffettivo)
+                dOut(i_s, OUTVeloByPass) = IPLTCalc.NewVelocitaSerranda(k_mod, k_serie, dOut(i_s, OUTNumeroRecup), AppInseriti, IPLTCalc.LunghezzaByPass(i_s), TaglioEffettivo)
 
             Else
                 dOut(i_s, OUTVeloByPass) = 0
@@ -776,23 +766,23 @@ Public Class CalcBox
             End If
 
 
-            dOut(i_s, OUTEfEnergetica) = IPLTCalc.CalcCOP_Eff(su_i)
+            dOut(i_s, OUTEfEnergetica) = IPLTCalc.CalcCOP_Eff(i_s)
 
-            dOut(i_s, OUTClasseRecu) = IPLTCalc.CalcCOP_H(su_i)
-            dOut(i_s, OUTDP_Max) = TornaDP_Massima(IPLTCalc.PressDifferenzialeMax(su_i))
-            dOut(i_s, OUT_DryEta_bal_designT) = IPLTCalc.Calc_DryEta_bal_designT(su_i)
-            dOut(i_s, OUTEtaWet_QarDesignT) = IPLTCalc.Eta_wet_Qar_bal_designT(su_i)
-            dOut(i_s, OUT_DryEta_EN13053) = IPLTCalc.CalcCOP_DryEta(su_i)
-            dOut(i_s, OUTDPr_std) = IPLTCalc.DPr_std(su_i)
-            dOut(i_s, OUTDPe_std) = IPLTCalc.DPe_std(su_i)
-            dOut(i_s, OUTOUTDP_diff_incr) = IPLTCalc.DP_diff_incremento(su_i) * 100
+            dOut(i_s, OUTClasseRecu) = IPLTCalc.CalcCOP_H(i_s)
+            dOut(i_s, OUTDP_Max) = TornaDP_Massima(IPLTCalc.PressDifferenzialeMax(i_s))
+            dOut(i_s, OUT_DryEta_bal_designT) = IPLTCalc.Calc_DryEta_bal_designT(i_s)
+            dOut(i_s, OUTEtaWet_QarDesignT) = IPLTCalc.Eta_wet_Qar_bal_designT(i_s)
+            dOut(i_s, OUT_DryEta_EN13053) = IPLTCalc.CalcCOP_DryEta(i_s)
+            dOut(i_s, OUTDPr_std) = IPLTCalc.DPr_std(i_s)
+            dOut(i_s, OUTDPe_std) = IPLTCalc.DPe_std(i_s)
+            dOut(i_s, OUTOUTDP_diff_incr) = IPLTCalc.DP_diff_incremento(i_s) * 100
             dOut(i_s, DeliveryTime) = TempoConsegna(k_serie)
             dOut(i_s, OUTPesoLordo) = calc_PesoLordo(dOut(i_s, OUTPeso), _
                                                    Diagonale, _
                                                    dOut(i_s, OUTLunghTotale))
             dOut(i_s, OUTAttuatori) = NrAttuatori(Diagonale, num_recu, _
                                                  k_serie)
-            dOut(i_s, OUTTorque) = ValoreTorque(Diagonale, massimo, k_serie)
+            dOut(i_s, OUTTorque) = ValoreTorque(Diagonale, LunghTotale, k_serie)
 
 
                 dOut(i_s, OUTCodSerie) = k_serie
@@ -818,12 +808,12 @@ Public Class CalcBox
 
                 insieme = TornaSiglaRecuperatore(dOut(i_s, OUTSingDoppio), _
                                                     dataInp.ModoCalcolo, k_serie, dataInp.kGruppo, dataInp.materiale, k_mod, _
-                                                            dataInp.CodeTempRange, massimo, k_spacing, dOut(i_s, OUTNumModul), _
-                                                            dOut(i_s, OUTNumeroRecup), dataInp.OpzTV, dataInp.OpzXS, IPLTCalc.OpzRFselected(su_i), code_fianco, _
+                                                            dataInp.CodeTempRange, LunghTotale, k_spacing, dOut(i_s, OUTNumModul), _
+                                                            dOut(i_s, OUTNumeroRecup), dataInp.OpzTV, dataInp.OpzXS, IPLTCalc.OpzRFselected(i_s), code_fianco, _
                                                             dataInp.OpzCD, dataInp.OpzCS, dataInp.OpzNS, _
                                                             dataInp.SigillaturaSuppl(), dataInp.TipoByPass, dOut(i_s, OUTLunghByPass), dataInp.PosizioneAlbero, _
                                                             dataInp.SezioneAlbero, dataInp.SporgenzaAlbero, dataInp.DiametroAlbero, _
-                                                            dataInp.CodiceMaterialeSerranda, Lung4, TaglioHerEffettivo)
+                                                            dataInp.CodiceMaterialeSerranda, QuotaC, TaglioEffettivo)
 
                 sOut(i_s, OUT_Descri) = insieme
 
@@ -952,7 +942,7 @@ Public Class CalcBox
     Private Function CalcRotativi(ByRef dOut(,) As Double, ByRef sOut(,) As String) As Integer
         Dim ContaSeleRotative, i, j As Integer
         Dim ConcludiCalcoli As Integer
-        Dim OUT_ModelloMaggiorato As Integer
+        Dim NumSettori As Integer
 
 
         Dim DiaRota_mm, Rota_H, Rota_L, Rota_P, Rota_Prof As Double
@@ -981,7 +971,7 @@ Public Class CalcBox
         ConcludiCalcoli = 0
 
         Dim Pamb_mbar, Z_altitudine, P_atmD As Double
-        Dim Qae, Qar, Mass_trasf As Double
+        Dim Qae, Qar As Double
         Dim Umid_rel_rinnovoIN, Temp_rinnovoIN As Double
         Dim Temp_espulsaIN, Umid_rel_espulsaIN As Double
         Dim PortataARIAQ_R As Double
@@ -1014,10 +1004,8 @@ Public Class CalcBox
 
         Qmin = min_D(PortataARIAQ_E, PortataARIAQ_R)
 
-        Mass_trasf = dataInp.Patm
-
         If dataInp.NoCalSecond = 1 Then
-            If dataInp.NoCalSecond = 1 Then AdeguoPortataStd(SECONDO_CALCOLO, P_atmD, Qae1_2calcoli, Qar1_2calcoli)
+            AdeguoPortataStd(SECONDO_CALCOLO, P_atmD, Qae1_2calcoli, Qar1_2calcoli)
             PortataARIAQ_E_1_2calcoli = (Qae1_2calcoli / 3600) * GST
             Temp_rinnovoIN1_2calcoli = dataInp.SecondTempAriaRinnovoIN
             Umid_rel_rinnovoIN1_2calcoli = dataInp.SecondUmidRelRinnovoIN
@@ -1034,7 +1022,7 @@ Public Class CalcBox
                                      dataInp.Purge, dataInp.kMatTel, dataInp.posFlussi, dataInp.dia_mm, _
                                      dataInp.RPM, Qae, _
                                      Temp_rinnovoIN, Umid_rel_rinnovoIN, Qar, Temp_espulsaIN, _
-                                     Umid_rel_espulsaIN, Mass_trasf, dataInp.RendimentoMin, dataInp.DPmax, _
+                                     Umid_rel_espulsaIN, Pamb_mbar, dataInp.RendimentoMin, dataInp.DPmax, _
                                      Qae1_2calcoli, Temp_rinnovoIN1_2calcoli, Umid_rel_rinnovoIN1_2calcoli, Qar1_2calcoli, _
                                      Temp_espulsaIN1_2calcoli, Umid_rel_espulsaIN1_2calcoli, dataInp.Hmin_mm, dataInp.Lmin_mm, dataInp.Hmax_mm, dataInp.Lmax_mm, dataInp.H_Select, dataInp.L_Select, RipeteOrdinamento, Sel_R)
 
@@ -1146,7 +1134,7 @@ Public Class CalcBox
 
                 COP_data = Torna_ClasseEnergetica(dataInp.UtenteUsa, dataInp.NoCalSecond, RPM_rota, Kp, _
                                               dataInp.mate_rota, KModoFlussi, DiaRota_mm, _
-                                              Qae, Mass_trasf, PowerDrive, _
+                                              Qae, Pamb_mbar, PowerDrive, _
                                               Temp_rinnovoIN, Temp_espulsaIN, _
                                               Umid_rel_rinnovoIN, Umid_rel_espulsaIN, _
                                               Qae1_2calcoli, Temp_rinnovoIN1_2calcoli, Temp_espulsaIN1_2calcoli, _
@@ -1215,14 +1203,14 @@ Public Class CalcBox
                                        dataInp.kTel, dataInp.kMatTel, dataInp.Tel_TP, dataInp.kDrive, _
                                        Rota_H, Rota_L, kparaNr, kdoppioNr, kQueryNr, dataInp.kCab, _
                                        dataInp.Purge, dataInp.PowerBelt, kConfig, _
-                                       dataInp.Opz_RuotaSettorized, dataInp.ModoCalcolo, OUT_ModelloMaggiorato)
+                                       dataInp.Opz_RuotaSettorized, dataInp.ModoCalcolo, NumSettori)
 
 
-                sOut(i, 0) = Trim(SiglaRota)
+                sOut(i, OUT_Descri) = Trim(SiglaRota)
 
                 dOut(i, OUTROTA_NumSettoriCasing) = 0
-                If OUT_ModelloMaggiorato > 1 Then dOut(i, OUTROTA_NumSettoriCasing) = 1
-                dOut(i, OUTROTA_NumSettoriRotor) = OUT_ModelloMaggiorato
+                If NumSettori > 1 Then dOut(i, OUTROTA_NumSettoriCasing) = 1
+                dOut(i, OUTROTA_NumSettoriRotor) = NumSettori
 
                 dOut(i, SecondOUTROTATempAriaRinnovo) = Sel_R(i, 32)
                 dOut(i, SecondOUTROTAUmidRelRinnovo) = Sel_R(i, 33)
@@ -1274,7 +1262,7 @@ Public Class CalcBox
                 End If
             Next
 
-            Ordina(dOut, sOut, 34, ContaSeleRotative, ConcludiCalcoli, False)
+            Ordina(dOut, sOut, OUTROTAPrezzo, ContaSeleRotative, ConcludiCalcoli, False)
 
         End If
 
@@ -1287,11 +1275,11 @@ Public Class CalcBox
                                       ByRef Rend_Temp As Double, ByRef Rend_H As Double)
 
         Dim T1ra, UR1ra As Double
-        Dim UR1ra_ev As Double
+        Dim X1ra As Double
         Dim Q1_min As Double
         Dim Qae1, Qar1 As Double
-        Dim L1, L4, L6 As Double
-        Dim L1ra_ev As Double
+        Dim RappUmid, RappTemp, X_EspulsaIN As Double
+        Dim X_RinnovoIN As Double
 
 
         UR1ra = Sel_R(i, 33)
@@ -1299,15 +1287,15 @@ Public Class CalcBox
         Qae1 = dataInp.SecondPortataAriaEspulsa
         Q1_min = min_D(Qar1, Qae1)
         T1ra = Sel_R(i, 32)
-        UR1ra_ev = B_Calc_X(dataInp.Patm / 1000, T1ra, UR1ra / 100)
-        L1ra_ev = B_Calc_X(dataInp.Patm / 1000, dataInp.SecondTempAriaRinnovoIN, dataInp.SecondUmidRelRinnovoIN / 100)
-        L6 = B_Calc_X(dataInp.Patm / 1000, dataInp.SecondTempAriaEspulsaIN, dataInp.SecondUmidRelEspulsaIN / 100)
-        L4 = Math.Abs(T1ra - dataInp.SecondTempAriaRinnovoIN) / Math.Abs((dataInp.SecondTempAriaEspulsaIN) - dataInp.SecondTempAriaRinnovoIN) * 100
-        L1 = Math.Abs(UR1ra_ev - L1ra_ev) / Math.Abs(L6 - L1ra_ev) * 100
-        R_Temp = L4
-        R_H = L1
-        Rend_Temp = L4 * Qar1 / Q1_min
-        Rend_H = L1 * Qar1 / Q1_min
+        X1ra = B_Calc_X(dataInp.Patm / 1000, T1ra, UR1ra / 100)
+        X_RinnovoIN = B_Calc_X(dataInp.Patm / 1000, dataInp.SecondTempAriaRinnovoIN, dataInp.SecondUmidRelRinnovoIN / 100)
+        X_EspulsaIN = B_Calc_X(dataInp.Patm / 1000, dataInp.SecondTempAriaEspulsaIN, dataInp.SecondUmidRelEspulsaIN / 100)
+        RappTemp = Math.Abs(T1ra - dataInp.SecondTempAriaRinnovoIN) / Math.Abs(dataInp.SecondTempAriaEspulsaIN - dataInp.SecondTempAriaRinnovoIN) * 100
+        RappUmid = Math.Abs(X1ra - X_RinnovoIN) / Math.Abs(X_EspulsaIN - X_RinnovoIN) * 100
+        R_Temp = RappTemp
+        R_H = RappUmid
+        Rend_Temp = RappTemp * Qar1 / Q1_min
+        Rend_H = RappUmid * Qar1 / Q1_min
 
     End Sub
 
@@ -1318,11 +1306,11 @@ Public Class CalcBox
 
 
         Dim T1ra, UR1ra As Double
-        Dim UR1ra_ev As Double
+        Dim X1ra As Double
         Dim Q1_min As Double
         Dim Qae1, Qar1 As Double
-        Dim L1, L4, L6 As Double
-        Dim L1ra_ev As Double
+        Dim RappUmid, RappTemp, X_EspulsaIN As Double
+        Dim X_RinnovoIN As Double
 
 
         UR1ra = Sel_R(i, 5)
@@ -1330,16 +1318,16 @@ Public Class CalcBox
         Qae1 = dataInp.PortataAriaEspulsaStd
         Q1_min = min_D(Qar1, Qae1)
         T1ra = Sel_R(i, 4)
-        UR1ra_ev = B_Calc_X(dataInp.Patm / 1000, T1ra, UR1ra / 100)
-        L1ra_ev = B_Calc_X(dataInp.Patm / 1000, dataInp.TempAriaRinnovoIN, dataInp.UmidRelRinnovoIN / 100)
-        L6 = B_Calc_X(dataInp.Patm / 1000, dataInp.TempAriaEspulsaIN, dataInp.UmidRelEspulsaIN / 100)
-        L4 = Math.Abs(T1ra - dataInp.TempAriaRinnovoIN) / Math.Abs((dataInp.TempAriaEspulsaIN) - dataInp.TempAriaRinnovoIN) * 100
-        L1 = Math.Abs(UR1ra_ev - L1ra_ev) / Math.Abs(L6 - L1ra_ev) * 100
+        X1ra = B_Calc_X(dataInp.Patm / 1000, T1ra, UR1ra / 100)
+        X_RinnovoIN = B_Calc_X(dataInp.Patm / 1000, dataInp.TempAriaRinnovoIN, dataInp.UmidRelRinnovoIN / 100)
+        X_EspulsaIN = B_Calc_X(dataInp.Patm / 1000, dataInp.TempAriaEspulsaIN, dataInp.UmidRelEspulsaIN / 100)
+        RappTemp = Math.Abs(T1ra - dataInp.TempAriaRinnovoIN) / Math.Abs(dataInp.TempAriaEspulsaIN - dataInp.TempAriaRinnovoIN) * 100
+        RappUmid = Math.Abs(X1ra - X_RinnovoIN) / Math.Abs(X_EspulsaIN - X_RinnovoIN) * 100
 
-        R_Temp = L4
-        R_H = L1
-        Rend_Temp = L4 * Qar1 / Q1_min
-        Rend_H = L1 * Qar1 / Q1_min
+        R_Temp = RappTemp
+        R_H = RappUmid
+        Rend_Temp = RappTemp * Qar1 / Q1_min
+        Rend_H = RappUmid * Qar1 / Q1_min
 
 
     End Sub

@@ -115,7 +115,7 @@ Module ModServoInfo
 
             Risposta = "AHRI2"
 
-            ModServ.AdeguoPortataStd(CInt(PRIMO_CALCOLO), dataInp.iPmmHg, QD, QR)
+            ModServ.AdeguoPortataStd(PRIMO_CALCOLO, dataInp.iPmmHg, QD, QR)
             RispCD = Check_AHRI(dataInp.TempAriaEspulsaIN, dataInp.UmidRelEspulsaIN, QD, QR, dataInp.iPmmHg)
 
             If RispCD = True Then
@@ -128,7 +128,7 @@ Module ModServoInfo
                 Else
 
                     ' QD is passed as Qar, the numerator of the ratio, and QR as Qae.
-                    ModServ.AdeguoPortataStd(CInt(SECONDO_CALCOLO), dataInp.iPmmHg, QD, QR)
+                    ModServ.AdeguoPortataStd(SECONDO_CALCOLO, dataInp.iPmmHg, QD, QR)
                     RispCD = Check_AHRI(dataInp.SecondTempAriaEspulsaIN, dataInp.SecondUmidRelEspulsaIN, QD, QR, dataInp.iPmmHg)
                     If RispCD = True Then
                         RispCR = Check_AHRI(dataInp.SecondTempAriaRinnovoIN, dataInp.SecondUmidRelRinnovoIN, QD, QR, dataInp.iPmmHg)
@@ -203,7 +203,7 @@ Module ModServoInfo
         'DB=Temperatura a bulbo secco
         'HJ=Entalpia della miscela
 
-        Dim geh As Double, Dpb As Double, Sge As Double, ManS As Double, iJ As Integer, i2 As Integer
+        Dim geh As Double, Dpb As Double, ManS As Double, iJ As Integer, i2 As Integer
         B_WBdaUR = DB
         geh = Abs(DB) + 100
         For iJ = 1 To 6

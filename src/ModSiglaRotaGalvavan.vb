@@ -13,7 +13,6 @@ Module ModSiglaRotaGalvavan
         Dim c1 As String = "-"
         Dim c2 As String = "/"
         Riga = ""
-        Dim CodBoard As String = ""
         TornaSiglaRotaGalvavan = "RR"
         ' Most columns add a "-" or "/" after their segment. Columns 2, 10, 16, 18 and 19 add
         ' none, so they join the next segment directly. Example: columns 16 to 19 equal to 1, 3,
@@ -33,7 +32,6 @@ Module ModSiglaRotaGalvavan
                     Riga = "B"
                     ' CInt rounds half to even, so 2.5 also gives "E". Any other value gives "B".
                     If CInt(Mtx(kCalc, k)) = 2 Then Riga = "E"
-                    Riga = Riga
 
                 Case 3 'Typology
                     ' The Double is turned into text with the current culture, so a non-integer
@@ -61,16 +59,14 @@ Module ModSiglaRotaGalvavan
                     ' Columns 9, 11, 13, 14 and 15 hold character codes. The values 48 to 57
                     ' become "0" to "9"; any other value yields an empty string, leaving only the
                     ' prefix and separator.
-                    CodBoard = TornaNumeroToChAscii(Mtx(kCalc, k))
-                    Riga = CodBoard & c1
+                    Riga = TornaNumeroToChAscii(Mtx(kCalc, k)) & c1
 
                 Case 10
 
                     Riga = Torna_IN(Mtx(kCalc, k))
 
                 Case 11
-                    CodBoard = TornaNumeroToChAscii(Mtx(kCalc, k))
-                    Riga = CodBoard & c1
+                    Riga = TornaNumeroToChAscii(Mtx(kCalc, k)) & c1
 
                 Case 12
                     Riga = Torna_PS(Mtx(kCalc, k)) & c1
@@ -108,11 +104,8 @@ Module ModSiglaRotaGalvavan
     ''' </summary>
     Private Function TornaNumeroToChAscii(k As Double) As String
         Dim Riga As String = ""
-        Dim NN As Double
 
-        NN = k
-
-        Select Case NN
+        Select Case k
             Case 48
                 Riga = "0"
             Case 49
@@ -148,7 +141,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_Cabling(kChiama As Integer, k As Double) As String
         'Cabling Input ('C0','C1','CP','CL') - (cabling board type/option to select configuration of cabling board), specifying how cables can be allocated to let components receive proper signal from safety board.
         Dim Riga As String = ""
-        Dim CodBoard As String = ""
 
         If kChiama = 0 Then 'Cabling Input
             Riga = "C"
@@ -184,7 +176,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_Drive(kChiama As Integer, k As Double) As String
         'Drive Input ('D0','DG','DS') - (drive board type/option to select configuration of drive board), specifying how doors can be allocated to let components (condenser, evaps) to receive proper power supply.
         Dim Riga As String = ""
-        Dim CodBoard As String = ""
 
         If kChiama = 0 Then 'Drive Input
             Riga = "D"
@@ -225,7 +216,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_PS(k As Double) As String
 
         Dim Riga As String = ""
-        Dim CodBoard As String = ""
 
         Select Case CInt(k)
             Case Is = 1
@@ -249,7 +239,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_IN(k As Double) As String
 
         Dim Riga As String = "I"
-        Dim CodBoard As String = ""
 
         Select Case CInt(k)
 
@@ -280,7 +269,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_WT(k As Double) As String
 
         Dim Riga As String = ""
-        Dim CodBoard As String = ""
 
         Select Case CInt(k)
             Case Is = 1
@@ -302,7 +290,6 @@ Module ModSiglaRotaGalvavan
     Private Function Torna_HT(k As Double) As String
 
         Dim Riga As String = ""
-        Dim CodBoard As String = ""
 
         Select Case CInt(k)
             Case Is = 1

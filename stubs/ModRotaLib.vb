@@ -132,7 +132,7 @@ Public Module ModRotaLib
                              ByVal Hsel As Double, ByVal Lsel As Double, ByVal RipeteOrdinamento As Double, _
                              ByRef Sel_R(,) As Double) As Integer
         Dim trovate As New List(Of Double())
-        Dim D, D0, D1, oacf, eatr As Double
+        Dim D, D0, D1, eatr As Double
         Dim r, r2, riga As Double()
         D0 = 500 : D1 = 2500
         If Dia > 0 Then D0 = Dia : D1 = Dia

@@ -245,7 +245,7 @@ Namespace PLT_CALCLib
                                   ByVal OptSC As Integer, ByVal OptTV As Integer, ByVal OptReg As Integer, ByVal OptXS As Integer, _
                                   ByVal kReg As Integer, ByVal OptAZ As Integer, ByVal OptSu As Integer, ByVal OptCS As Integer, _
                                   ByVal OptNS As Integer, ByVal TipoBp As Integer, ByVal len_Bypass As Double, ByVal Scon As Double, _
-                                  ByVal Coeff_moltplic As Double, ByVal LungExt As Double, ByVal Valvola As Integer, _
+                                  ByVal Coeff_moltplic As Double, ByVal LungExt As Double, ByVal TipoFia As Integer, _
                                   ByVal TipoInst As Integer, ByVal NrUnita As Integer) As Double
             Return Listino(NumGr, kMat, kSerie, kMod, kPasso, kTemp, OptTV, OptXS, OptCS, OptNS, TipoBp, len_Bypass, Scon, _
                            Coeff_moltplic, LungExt, NrUnita)
